@@ -60,7 +60,7 @@ Public Class CQuickTextHotkeysPro
   Private Const m_prefToolbarButtonWanted As String = "ToolbarButtonWanted"
   Private Const m_prefHotkeyMods As String = "HotKeyMods"  'added to 'key to difierentiate from m_oldHotkey Mods
   Private Const m_prefHotkeyValue As String = "HotKeyValue"  'added to 'key to difierentiate from m_oldHotkeyValue
-  Private Const m_prefHotkeyKeystroke As String = "HotKeyKeystroke"
+  Private Const m_prefHotkeyKeystroke As String = "HotkeyKeystroke"
   Private Const m_prefHotkeyCount As String = "HotkeyCount"
   Private Const m_prefHotkeyAvailable As String = "HotkeyAvailable"
   Private Const m_prefDebug As String = "Debug"
@@ -894,7 +894,7 @@ hell:
           Err.Clear()
           ' Errors are reported again only after the inspector lookups, which may fail quietly.
           On Error GoTo hell
-          Dim AdoptFont As Object = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "QuickTextHotkeysPro", "AdoptFont", "False")
+          Dim AdoptFont As Object = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "QuickTextHotkeysPro", "AdoptFont" & index, "False")
 
           Dim objParse As CInspectorText = New CInspectorText()
 
@@ -1592,14 +1592,14 @@ hell:
         ' Two targets joined by " AND "; QuickTextInsert matches each one as a substring.
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "PlacementWanted" & 1, "SubjectAfter AND Insert Before Next Email Header")
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "ToolbarButtonWanted" & 1, "True")
-        SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "HotKeyKeystroke" & 1, "F5")
+        SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "HotkeyKeystroke" & 1, "F5")
 
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "Title" & 2, "EAR")
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "TextToInsert" & 2, "EAR DATA ENCLOSED: ")
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "TextToInsertIntoBody" & 2, "WARNING: This document contains technical data as defined in the ITAR and is subject to the export control laws of the U.S. Government. It may not be exported or transferred to any foreign person or foreign entity without prior written approval from Brightlens, Inc. and the U.S. State Department.")
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "PlacementWanted" & 2, "SubjectBefore AND Insert Before Next Email Header")
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "ToolbarButtonWanted" & 2, "True")
-        SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "HotKeyKeystroke" & 2, "F6")
+        SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "HotkeyKeystroke" & 2, "F6")
 
         Dim strNewToolbarPreamble As String
 

@@ -318,7 +318,7 @@ ErrHandler:
         ' When no hotkey is stored, "0" is shown and passed to ConvertToKeystroke.
         hotKeySetting = GetSetting(YSUtil_GetAppTitle(), _
             "QuickTextHotkeysPro", _
-            "HotKeyKeystroke", _
+            "HotkeyKeystroke", _
             CStr(0))
 
         lblHotkey.Text = hotKeySetting
@@ -489,8 +489,8 @@ ErrHandler:
             SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", "DateYearMod", NumYear.Value.ToString)
 
             ' hotK is read before the new keystroke is written, so the comparison below sees the
-            ' old stored value. Registry value names ignore case, so this is the same value Load
-            ' reads as "HotKeyKeystroke".
+            ' old stored value. Value names are case-sensitive in some settings stores, so Load
+            ' reads it under the same spelling, "HotkeyKeystroke".
             hotK = GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", "HotkeyKeystroke", "F5")
             lastLineNumber = 12
             ' When there is no keystroke, no hotkey value is written.

@@ -50,7 +50,7 @@ Public Class UC1
     Private Const m_prefEditHotkeyMods As String = "EditHotKeyMods"
     Private Const m_prefDateFormat As String = "DateFormat"
     Private Const m_prefTimeFormat As String = "TimeFormat"
-    Private Const m_oldHotkeyKeystroke As String = "OldValueKeystroke"
+    Private Const m_oldHotkeyKeystroke As String = "OldHotKeyKeystroke"
 
     Private Const m_prefID As String = "Id"
     Private Const m_prefTitle As String = "Title"
@@ -249,7 +249,7 @@ EH:
 
         ' The module is told to refresh only when the enabled state or the keystroke changed. For
         ' example, if F5 was saved before and F5 is chosen now with the box still checked, nothing
-        ' is sent. The previous keystroke is kept under OldValueKeystroke before the message goes
+        ' is sent. The previous keystroke is kept under OldHotKeyKeystroke before the message goes
         ' out.
         If prevHotkeyState <> CInt(chkEnableHotkey.CheckState) Or m_editHotkey.IsMatch(oldHotkey) = False Then
             Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", m_oldHotkeyKeystroke, prevKeystrokeString)
