@@ -35,9 +35,9 @@ Public Module Harness
     If m_answers.Count = 0 Then m_poll.Stop() : Return
     Dim pending = m_answers(0)
     For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-      If f.Visible AndAlso pending.Key(f) Then
+      If f.Visible AndAlso pending.Key.Invoke(f) Then
         m_answers.RemoveAt(0)
-        pending.Value(f)
+        pending.Value.Invoke(f)
         Return
       End If
     Next

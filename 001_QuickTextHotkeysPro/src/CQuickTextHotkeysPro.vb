@@ -1979,7 +1979,7 @@ hell:
         If Not m_olExplorerMailItem Is Nothing Then
           ExplorerUnMapUnderlyingItems()
           GC.Collect()
-          GC.WaitForFullGCComplete(m_explorerRulePopupId)
+          GC.WaitForPendingFinalizers()
         End If
         iStep = 20
         WriteToLog("ExplorerMapUnderlyingItem", "Mapping MailItem: " & olObj.Subject)

@@ -123,7 +123,7 @@ Namespace Microsoft.Office.Interop.Outlook
   Public Class MailItem
     Private m_inspector As Inspector
     Public Property Application As Application
-    Public Property Subject As String = ""
+    Private m_subject As String = ""
     ''' <summary>The body as rich text (RTF) or plain text, as the host keeps it.</summary>
     Public Property Body As String = ""
     Public Property BodyFormat As OlBodyFormat = OlBodyFormat.olFormatRichText
@@ -133,6 +133,8 @@ Namespace Microsoft.Office.Interop.Outlook
     Public ReadOnly Property Recipients As Recipients
     Public Property MessageClass As String = "IPM.Note"
 
+    ''' <summary>Raised after a property changes (its name, e.g. "Subject"): an open window shows the new value.</summary>
+    Public Event PropertyChange(ByVal Name As String)
     Public Event Reply(ByVal Response As Object, ByRef Cancel As Boolean)
     Public Event ReplyAll(ByVal Response As Object, ByRef Cancel As Boolean)
 
@@ -140,6 +142,16 @@ Namespace Microsoft.Office.Interop.Outlook
       Application = app
       Recipients = New Recipients(app)
     End Sub
+
+    Public Property Subject As String
+      Get
+        Return m_subject
+      End Get
+      Set(ByVal value As String)
+        m_subject = value
+        RaiseEvent PropertyChange("Subject")
+      End Set
+    End Property
 
     Public ReadOnly Property [Class] As OlObjectClass
       Get
