@@ -1,10 +1,41 @@
 ''' <summary>
-''' What the tests share: answering the dialogs that a job opens through Application.OpenForms,
-''' pumping the message loop until something happens, and plain assertions.
+''' What the tests share: the start program as a user starts it, rules saved as the editor saves them,
+''' answering the dialogs that a job opens through Application.OpenForms, pumping the message loop
+''' until something happens, and plain assertions.
 ''' </summary>
 Public Module Harness
+  Public Const App As String = "ElnetoSoftware Engine"
+  Public Const Section As String = "QuickTextHotkeysPro"
+  Public Host As EngineHost.Engine
+  ''' <summary>Titles of the module's error boxes ("QuickTextHotkeysPro.…"), closed when seen.</summary>
+  Public ReadOnly Errors As New List(Of String)
   Private WithEvents m_poll As New Timer With {.Interval = 50}
   Private ReadOnly m_answers As New List(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
+
+  ''' <summary>Starts the start program as a user does and returns its engine.</summary>
+  Public Function StartHost() As EngineHost.Engine
+    m_poll.Start()
+    Host = New EngineHost.Engine
+    Host.Start()
+    Return Host
+  End Function
+
+  ''' <summary>Saves rule slot n as the rule editor leaves it, and raises the rule count to n.</summary>
+  Public Sub SaveRule(ByVal n As Integer, ByVal title As String, ByVal keystroke As String, ByVal text As String, Optional ByVal placement As String = "Current Position", Optional ByVal rtf As String = "", Optional ByVal more As String = "")
+    SaveSetting(App, Section, "Title" & n, title)
+    SaveSetting(App, Section, "HotkeyKeystroke" & n, keystroke)
+    SaveSetting(App, Section, "TextToInsert" & n, text)
+    SaveSetting(App, Section, "RTFToInsert" & n, rtf)
+    SaveSetting(App, Section, "PlacementWanted" & n, placement)
+    For Each pair As String In more.Split({";"c}, StringSplitOptions.RemoveEmptyEntries)
+      SaveSetting(App, Section, pair.Split("="c)(0) & n, pair.Split("="c)(1))
+    Next
+    If CInt(GetSetting(App, Section, "HotkeyCount", "0")) < n Then SaveSetting(App, Section, "HotkeyCount", n)
+  End Sub
+
+  Public Function Key(ByVal code As Keys, Optional ByVal ctrl As Boolean = False, Optional ByVal shift As Boolean = False, Optional ByVal alt As Boolean = False) As HookLibrary.KeyStroke
+    Return New HookLibrary.KeyStroke With {.KeyCode = code, .Ctrl = ctrl, .Shift = shift, .Alt = alt}
+  End Function
 
   ''' <summary>Once a form matching the test is shown, runs the answer on it (each answer once, in order).</summary>
   Public Sub WhenShown(ByVal test As Func(Of Form, Boolean), ByVal answer As Action(Of Form))
@@ -18,8 +49,7 @@ Public Module Harness
   End Sub
 
   Public Sub Click(ByVal f As Control, ByVal buttonText As String)
-    Dim b As Button = FindAll(Of Button)(f).First(Function(x) x.Text.Replace("&", "") = buttonText)
-    b.PerformClick()
+    FindAll(Of Button)(f).First(Function(x) x.Text.Replace("&", "") = buttonText).PerformClick()
   End Sub
 
   Public Function FindAll(Of T As Control)(ByVal parent As Control) As List(Of T)
@@ -32,7 +62,13 @@ Public Module Harness
   End Function
 
   Private Sub m_poll_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_poll.Tick
-    If m_answers.Count = 0 Then m_poll.Stop() : Return
+    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+      If f.Visible AndAlso f.Text.StartsWith("QuickTextHotkeysPro.") Then
+        Errors.Add(f.Text)
+        f.Close()
+      End If
+    Next
+    If m_answers.Count = 0 Then Return
     Dim pending = m_answers(0)
     For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
       If f.Visible AndAlso pending.Key.Invoke(f) Then
@@ -53,7 +89,7 @@ Public Module Harness
     End While
   End Sub
 
-  ''' <summary>Pumps the message loop for a while, for timers that must have had their chance.</summary>
+  ''' <summary>Pumps the message loop for a while, so timers have had their chance.</summary>
   Public Sub Pump(ByVal milliseconds As Integer)
     Dim until As Date = Now.AddMilliseconds(milliseconds)
     While Now < until
@@ -62,8 +98,11 @@ Public Module Harness
     End While
   End Sub
 
+  ''' <summary>Ends a test: the start program shuts down and every window closes.</summary>
   Public Sub CloseAll()
     m_answers.Clear()
+    If Host IsNot Nothing Then Host.MainWindow.Close()
+    Host = Nothing
     For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
       f.Dispose()
     Next

@@ -20,8 +20,10 @@ Public Module Runner
         Dim name As String = t.Name & "." & m.Name
         If args.Length > 0 AndAlso Not args.Any(Function(a) name.Contains(a)) Then Continue For
         ClearSettings()
+        Harness.Errors.Clear()
         Try
           m.Invoke(Activator.CreateInstance(t), Nothing)
+          If Harness.Errors.Count > 0 Then Throw New TargetInvocationException(New Exception("Error box: " & String.Join(", ", Harness.Errors)))
           passed += 1
           Console.WriteLine("PASS " & name)
         Catch ex As TargetInvocationException
