@@ -318,7 +318,6 @@ Partial Class frmManageHotkeys
         'cmdOK
         '
         Me.cmdOK.AutoSize = True
-        Me.cmdOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.cmdOK.Enabled = False
         Me.cmdOK.Location = New System.Drawing.Point(385, 547)
         Me.cmdOK.Name = "cmdOK"

@@ -433,8 +433,7 @@ ErrHandler:
 
         If Me.txtTitle.TextLength = 0 Then
             MsgBox("Please give the hotkey a title.", , "Quick Text Hotkeys Pro")
-            ' cmdOK has DialogResult.OK, so without this line a modal dialog would close even
-            ' though the title is empty.
+            ' The form stays open; its OK result is set only once the rule is saved.
             Me.DialogResult = Windows.Forms.DialogResult.None
             Exit Sub
         ElseIf RichTextBoxEx1.Text = "" Then
@@ -508,6 +507,9 @@ ErrHandler:
         ' AllDone is raised with Ok before Close. Because m_saving is set, the FormClosing pass
         ' started by Close neither prompts nor raises AllDone a second time.
         m_saving = True
+        ' The OK result is set here rather than on the button, so that the close it starts comes
+        ' after the save on every WinForms (Mono closes as soon as a button sets the result).
+        Me.DialogResult = Windows.Forms.DialogResult.OK
         m_result = MsgBoxResult.Ok
         RaiseEvent AllDone(m_result)
 
