@@ -46,7 +46,7 @@ Partial Friend Class frmChooseHotkey
         Dim keyconverter As New KeysConverter
         ' Text is converted rather than SelectedItem, so text typed into the key box is used as
         ' well.
-        keystrokeToAdd.KeyCode = keyconverter.ConvertFromString(cboHotkey.Text)
+        If cboHotkey.Text <> "" Then keystrokeToAdd.KeyCode = keyconverter.ConvertFromString(cboHotkey.Text)
 
         ' This builds the keystroke the same way cmdOK_Click does. Change both together so the
         ' preview matches what is validated.

@@ -306,7 +306,6 @@ Partial Class frmManageHotkeys
         'cmdCancel
         '
         Me.cmdCancel.AutoSize = True
-        Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.cmdCancel.Location = New System.Drawing.Point(509, 547)
         Me.cmdCancel.Name = "cmdCancel"
         Me.cmdCancel.Size = New System.Drawing.Size(94, 26)

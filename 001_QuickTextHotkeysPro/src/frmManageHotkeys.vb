@@ -617,12 +617,12 @@ ErrHandler:
                 End If
 
                 If Me.NumDay.Value <> 0 Then
-                    dateSorceText = ";Day=" & NumDay.Value.ToString
+                    dateSorceText &= ";Day=" & NumDay.Value.ToString
                 End If
 
 
                 If Me.NumYear.Value <> 0 Then
-                    dateSorceText = ";Year=" & NumYear.Value.ToString
+                    dateSorceText &= ";Year=" & NumYear.Value.ToString
                 End If
 
                 ' This cuts "<Date;date format>" down to "<Date", and the chosen format is then

@@ -557,21 +557,21 @@ EH:
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
                 ' Titles have the "&CrLf;" marker removed, which keeps them on one line. Every
                 ' other field gets the marker turned back into vbCrLf.
-                title = Replace(childNode.InnerText, "&CrLf;", "")
+                title = childNode.InnerText.Replace("&CrLf;", "")
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, title)
                 childNode = Nothing
 
                 lineNumber = 38
                 childNode = xmlNode.ChildNodes(2)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
                 lineNumber = 40
                 childNode = xmlNode.ChildNodes(3)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
@@ -579,57 +579,57 @@ EH:
                 childNode = xmlNode.ChildNodes(4)
                 WriteToLog("ReadSettingsFromXML", "Typename(childNode): " & TypeName(childNode))
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
                 lineNumber = 44
                 childNode = xmlNode.ChildNodes(5)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
                 lineNumber = 45
                 childNode = xmlNode.ChildNodes(6)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(7)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(8)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(9)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(10)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(11)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(12)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = Replace(childNode.InnerText, "&CrLf;", vbCrLf)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
                 childNode = Nothing
 
@@ -1185,7 +1185,7 @@ EH:
     End Sub
 
     Private Sub BindingNavigatorDeleteItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BindingNavigatorDeleteItem.Click
-        If Me.DataGridNames.SelectedRows.Count > 1 Then
+        If Me.DataGridNames.SelectedRows.Count > 0 Then
             ' The first selected row is removed on each pass. A row that cannot be removed is
             ' deselected so the loop still ends. Removals stay in memory until the Save button
             ' writes the list.
