@@ -33,6 +33,27 @@ Public Module Harness
     If CInt(GetSetting(App, Section, "HotkeyCount", "0")) < n Then SaveSetting(App, Section, "HotkeyCount", n)
   End Sub
 
+  Public Function NameListFile() As String
+    Return ElnetoShared.CYSUtil.YSUtil_GetAppDataFolder(False) & "QuickTextHotkeysProNameList.xml"
+  End Function
+
+  ''' <summary>Saves the name list file that the module loads at start-up.</summary>
+  Public Sub SaveNames(ByVal ParamArray nameThenEmail As String())
+    Dim names As New DataTable("NamesEmails")
+    names.Columns.Add("Name")
+    names.Columns.Add("Email")
+    For i As Integer = 0 To nameThenEmail.Length - 1 Step 2
+      names.Rows.Add(nameThenEmail(i), nameThenEmail(i + 1))
+    Next
+    IO.Directory.CreateDirectory(ElnetoShared.CYSUtil.YSUtil_GetAppDataFolder(False))
+    QuickTextHotkeysPro.QuickTextHotkeysShared.GlobalShared.SaveXMLNames(NameListFile(), names)
+  End Sub
+
+  ''' <summary>The engine's registered hotkeys, in the saved form, joined by "|".</summary>
+  Public Function HotkeyList() As String
+    Return String.Join("|", Host.YSGetHotkeyList().Cast(Of ElnetoSoftwareEngine.CUIElement).Select(Function(h) h.Hotkey.ToString()))
+  End Function
+
   Public Function Key(ByVal code As Keys, Optional ByVal ctrl As Boolean = False, Optional ByVal shift As Boolean = False, Optional ByVal alt As Boolean = False) As HookLibrary.KeyStroke
     Return New HookLibrary.KeyStroke With {.KeyCode = code, .Ctrl = ctrl, .Shift = shift, .Alt = alt}
   End Function

@@ -4,23 +4,6 @@ Imports QuickTextHotkeysPro.QuickTextHotkeysShared
 Public Class ModuleTests
   Private Const Prompt As String = "Quick Text Hotkeys Pro - Name Not Found"
 
-  ''' <summary>Saves the name list file that the module loads at start-up.</summary>
-  Private Shared Sub SaveNames(ByVal ParamArray nameThenEmail As String())
-    Dim names As New DataTable("NamesEmails")
-    names.Columns.Add("Name")
-    names.Columns.Add("Email")
-    For i As Integer = 0 To nameThenEmail.Length - 1 Step 2
-      names.Rows.Add(nameThenEmail(i), nameThenEmail(i + 1))
-    Next
-    Dim folder As String = ElnetoShared.CYSUtil.YSUtil_GetAppDataFolder(False)
-    IO.Directory.CreateDirectory(folder)
-    GlobalShared.SaveXMLNames(folder & "QuickTextHotkeysProNameList.xml", names)
-  End Sub
-
-  Private Shared Function NameListFile() As String
-    Return IO.File.ReadAllText(ElnetoShared.CYSUtil.YSUtil_GetAppDataFolder(False) & "QuickTextHotkeysProNameList.xml")
-  End Function
-
   ''' <summary>A new mail to the address, in its compose window.</summary>
   Private Shared Function MailTo(ByVal address As String) As EngineHost.ComposeWindow
     Dim compose = Host.NewMail()
@@ -33,10 +16,6 @@ Public Class ModuleTests
     Pump(1100)
     Host.PressHotkey(hotkey)
   End Sub
-
-  Private Shared Function HotkeyList() As String
-    Return String.Join("|", Host.YSGetHotkeyList().Cast(Of ElnetoSoftwareEngine.CUIElement).Select(Function(h) h.Hotkey.ToString()))
-  End Function
 
   <Test>
   Public Sub StartupAddsButtonsRulesAndHotkeys()
@@ -112,7 +91,7 @@ Public Class ModuleTests
                                           End Sub)
     Host.PressHotkey(Key(Keys.F7))
     AssertEqual("Hi Franky!", first.BodyBox.Text, "answered name")
-    AssertTrue(NameListFile().Contains("Franky Miller"), "name list saved")
+    AssertTrue(IO.File.ReadAllText(NameListFile()).Contains("Franky Miller"), "name list saved")
 
     Dim cancelled = MailTo("zoe@example.net")
     WhenShown(Function(f) f.Text = Prompt, Sub(f) Click(f, "Cancel"))
@@ -123,7 +102,7 @@ Public Class ModuleTests
     SaveSetting(App, Section, "EnableAutoNameList", "1")
     Dim guessed = MailTo("carlos.diaz@example.net")
     PressLater(Key(Keys.F7))
-    AssertTrue(NameListFile().Contains("<Row1>Carlos Diaz</Row1>"), "guessed name added and saved without asking: " & NameListFile())
+    AssertTrue(IO.File.ReadAllText(NameListFile()).Contains("<Row1>Carlos Diaz</Row1>"), "guessed name added and saved without asking")
     PressLater(Key(Keys.F7))
     AssertTrue(guessed.BodyBox.Text.EndsWith("Hi Carlos!"), "guessed name used")
 

@@ -46,25 +46,6 @@ Public Class OptionsTests
     End Sub)
   End Sub
 
-  Private Shared Function HotkeyList() As String
-    Return String.Join("|", Host.YSGetHotkeyList().Cast(Of ElnetoSoftwareEngine.CUIElement).Select(Function(h) h.Hotkey.ToString()))
-  End Function
-
-  Private Shared Function NameListFile() As String
-    Return ElnetoShared.CYSUtil.YSUtil_GetAppDataFolder(False) & "QuickTextHotkeysProNameList.xml"
-  End Function
-
-  Private Shared Sub SaveNames(ByVal ParamArray nameThenEmail As String())
-    Dim names As New DataTable("NamesEmails")
-    names.Columns.Add("Name")
-    names.Columns.Add("Email")
-    For i As Integer = 0 To nameThenEmail.Length - 1 Step 2
-      names.Rows.Add(nameThenEmail(i), nameThenEmail(i + 1))
-    Next
-    IO.Directory.CreateDirectory(ElnetoShared.CYSUtil.YSUtil_GetAppDataFolder(False))
-    GlobalShared.SaveXMLNames(NameListFile(), names)
-  End Sub
-
   Private Shared Function Emails() As String
     Return String.Join("|", GlobalShared.m_NamesTable.Rows.Cast(Of DataRow).Select(Function(r) r("Email")))
   End Function
