@@ -128,7 +128,6 @@ Namespace Microsoft.Office.Interop.Outlook
     Public Property Body As String = ""
     Public Property BodyFormat As OlBodyFormat = OlBodyFormat.olFormatRichText
     Public Property Sent As Boolean
-    Public Property Saved As Boolean
     Public Property Sender As Recipient
     Public ReadOnly Property Recipients As Recipients
     Public Property MessageClass As String = "IPM.Note"
@@ -164,8 +163,8 @@ Namespace Microsoft.Office.Interop.Outlook
       Return m_inspector
     End Function
 
+    ''' <summary>Keeps the item; this store holds items in memory, so nothing more is needed.</summary>
     Public Sub Save()
-      Saved = True
     End Sub
 
     Public Sub Send()
@@ -248,12 +247,6 @@ Namespace Microsoft.Office.Interop.Outlook
       Get
         If AddressEntry Is Nothing Then Return Name
         Return AddressEntry.Address
-      End Get
-    End Property
-
-    Public ReadOnly Property Resolved As Boolean
-      Get
-        Return AddressEntry IsNot Nothing
       End Get
     End Property
   End Class
