@@ -103,8 +103,7 @@ Public Class ModuleTests
     Dim guessed = MailTo("carlos.diaz@example.net")
     PressLater(Key(Keys.F7))
     AssertTrue(IO.File.ReadAllText(NameListFile()).Contains("<Row1>Carlos Diaz</Row1>"), "guessed name added and saved without asking")
-    PressLater(Key(Keys.F7))
-    AssertTrue(guessed.BodyBox.Text.EndsWith("Hi Carlos!"), "guessed name used")
+    AssertEqual("Hi Carlos!", guessed.BodyBox.Text, "guessed name used by the press that adds it")
 
     Dim lastMissing = MailTo("zoe@example.net")
     WhenShown(Function(f) f.Text = Prompt, Sub(f)

@@ -1428,6 +1428,7 @@ hell:
                   XMLDataPath = XMLDataPath & "QuickTextHotkeysProNameList.xml"
                   ' Saved at once, so the added name survives a restart.
                   GlobalShared.SaveXMLNames(XMLDataPath, GlobalShared.m_NamesTable)
+                  NameListRow = GlobalShared.m_NamesTable.Select("Email ='" & Replace(strEmail, "'", "''") & "'")
                 End If
               End If
             End If
