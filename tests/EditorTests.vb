@@ -62,7 +62,7 @@ Public Class EditorTests
     Dim g = Grid(rules)
     WhenEditor(Sub(f)
       Ctl(Of Control)(f, "txtTitle").Text = "Greeting"
-      Ctl(Of RichTextBox)(f, "RichTextBoxEx1").Text = "Hello"
+      Ctl(Of RichTextBox)(f, "RichTextBoxEx1").SelectedText = "Hello"
       Click(f, "OK")
     End Sub)
     Click(rules, "Add...")
@@ -77,7 +77,7 @@ Public Class EditorTests
     End Sub)
     Click(rules, "Edit...")
     AssertEqual("Greeting", shown, "editor on the selected rule")
-    AssertEqual("4|Hello rule", Settings(0, "HotkeyCount") & "|" & Settings(4, "Title"), "edited in its slot")
+    AssertEqual("4|Hello rule|Hello", Settings(0, "HotkeyCount") & "|" & Settings(4, "Title", "TextToInsert"), "edited in its slot, text as typed")
     WaitFor(Function() CStr(g(4, 2)) = "Hello rule", "edited row listed")
     Click(rules, "Close")
     AssertTrue(rules.IsDisposed OrElse Not rules.Visible, "grid closed")
@@ -219,6 +219,7 @@ Public Class EditorTests
       Click(f, "OK")
       stayed = f.Visible
       title.Text = "Named"
+      Ctl(Of RichTextBox)(f, "RichTextBoxEx1").Text = "Text"
       Click(f, "OK")
     End Sub)
     Click(rules, "Add...")

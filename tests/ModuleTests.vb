@@ -131,7 +131,7 @@ Public Class ModuleTests
   Public Sub BodyPlacements()
     SaveRule(1, "Top", "F7", "TOP ", "Top Of Body")
     SaveRule(2, "End", "F8", " END", "Bottom Of Body")
-    SaveRule(3, "Header", "F9", "HDR ", "Insert Before Next Email Header")
+    SaveRule(3, "Header", "F9", "HDR1 HDR2", "Insert Before Next Email Header", "{\rtf1\ansi HDR1\par HDR2\par}")
     SaveRule(4, "Here", "F10", "CUR ")
     Dim engine = StartHost()
     engine.MainWindow.SelectMail(engine.Mailbox.Inbox(0))
@@ -142,7 +142,7 @@ Public Class ModuleTests
     PressLater(Key(Keys.F7))
     PressLater(Key(Keys.F8))
     PressLater(Key(Keys.F9))
-    AssertTrue(body.Text.StartsWith("TOP " & vbLf & "CUR " & vbLf & "HDR From: Anna Berg"), "top, caret, header: " & body.Text)
+    AssertTrue(body.Text.StartsWith("TOP " & vbLf & "CUR " & vbLf & "HDR1" & vbLf & "HDR2" & vbLf & "From: Anna Berg"), "top, caret, header: " & body.Text)
     AssertTrue(body.Text.EndsWith("Anna END"), "bottom")
   End Sub
 

@@ -1,11 +1,12 @@
 ' Stand-in for RichTextBoxEx (the extended rich text editor with tool strip, ruler and spell check) :
-' an ordinary RichTextBox carrying the properties that frmManageHotkeys.Designer.vb sets. Text, Rtf,
-' Font, SelectionFont and the selection keep the RichTextBox behaviour; the extra properties are
-' plain auto-properties.
+' an ordinary RichTextBox carrying the properties that frmManageHotkeys.Designer.vb sets. Text, Font,
+' SelectionFont and the selection keep the RichTextBox behaviour, Rtf reads as on Windows; the extra
+' properties are plain auto-properties.
 
 Option Strict Off
 Option Explicit On
 
+Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 
 Namespace RichTextBoxEx
@@ -36,6 +37,19 @@ Namespace RichTextBoxEx
     Public Property SkipLinksOnReplace As Boolean
     Public Property SpellCheckSettings As i00SpellCheck.SpellCheckSettings
     Public Property UnitsForRuler As TextRuler.UnitType
+
+    ''' <summary>
+    ''' As the Windows control reads RTF, the last \par closes the document; Mono's RichTextBox reads it
+    ''' as one more empty line, so it is dropped before Mono reads the RTF.
+    ''' </summary>
+    Public Shadows Property Rtf As String
+      Get
+        Return MyBase.Rtf
+      End Get
+      Set(ByVal value As String)
+        MyBase.Rtf = Regex.Replace(value, "\\par\s*}\s*$", "}")
+      End Set
+    End Property
   End Class
 
   ''' <summary>The ruler shown above the text; only its unit type is used.</summary>

@@ -106,17 +106,32 @@ Namespace Microsoft.Office.Interop.Word
       [End] += text.Length
     End Sub
 
-    ''' <summary>Replaces the range with the contents of a file: rich text when it is RTF.</summary>
+    ''' <summary>
+    ''' Replaces the range with the contents of a file: rich text when it is RTF, its paragraphs in order
+    ''' and each ending in a line break, followed by what came after the range.
+    ''' </summary>
     Public Sub InsertFile(ByVal FileName As String)
       Dim contents As String = File.ReadAllText(FileName)
-      Dim before As Integer = m_doc.Box.TextLength
       m_doc.Box.Select(Start, [End] - Start)
-      If contents.StartsWith("{\rtf") Then
-        m_doc.Box.SelectedRtf = contents
-      Else
+      If Not contents.StartsWith("{\rtf") Then
         m_doc.Box.SelectedText = contents
+        [End] = Start + contents.Length
+        Return
       End If
-      [End] = [End] + m_doc.Box.TextLength - before
+      ' Mono's SelectedRtf puts the first paragraph at the caret and the others after the caret's line,
+      ' so the text goes in as it reads in a box of its own, then each character takes its font and colour.
+      Using rich As New RichTextBox With {.Rtf = contents}
+        m_doc.Box.SelectedText = rich.Text
+        For i As Integer = 0 To rich.TextLength - 1
+          ' Mono fails to format a line break alone on an empty line.
+          If rich.Text(i) = vbLf Then Continue For
+          rich.Select(i, 1)
+          m_doc.Box.Select(Start + i, 1)
+          m_doc.Box.SelectionFont = rich.SelectionFont
+          m_doc.Box.SelectionColor = rich.SelectionColor
+        Next
+        [End] = Start + rich.TextLength
+      End Using
     End Sub
   End Class
 
