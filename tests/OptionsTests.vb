@@ -234,6 +234,36 @@ Public Class OptionsTests
   End Sub
 
   <Test>
+  Public Sub NameListTabAddsNamesTypedInTheNewRow()
+    ' One name, as the module saves it: the new row is entered from the last row.
+    SaveNames("Chris Jones", "chris.jones@example.com")
+    Dim dialog = OpenOptions()
+    Dim grid = Ctl(Of DataGridView)(dialog.Page, "DataGridNames")
+    Ctl(Of TabControl)(dialog.Page, "tabControl1").SelectedIndex = 1
+    For Each name As String In {"Grace Hopper", "Alan Turing"}
+      Dim row As Integer = grid.NewRowIndex
+      grid.CurrentCell = grid.Rows(row).Cells(0)
+      grid.BeginEdit(True)
+      grid.EditingControl.Text = name
+      If name.StartsWith("Grace") Then
+        ' Tab as Mono's message loop hands it to the focused cell editor.
+        grid.EditingControl.PreProcessControlMessage(Message.Create(grid.EditingControl.Handle, &H100, New IntPtr(Keys.Tab), IntPtr.Zero))
+      Else
+        grid.CurrentCell = grid.Rows(row).Cells(1)
+      End If
+      grid.BeginEdit(True)
+      grid.EditingControl.Text = name.Split(" "c)(0).ToLower() & "@example.org"
+      grid.CurrentCell = grid.Rows(0).Cells(0)
+    Next
+    grid.ClearSelection()
+    grid.Rows(1).Selected = True
+    PressTool(dialog, "BindingNavigatorDeleteItem")
+    PressTool(dialog, "BindingNavigatorSaveItem")
+    AssertEqual("chris.jones@example.com|alan@example.org", Emails(), "module's name list")
+    AssertTrue(IO.File.ReadAllText(NameListFile()).Contains("<Row1>Alan Turing</Row1>"), "saved list")
+  End Sub
+
+  <Test>
   Public Sub ImportAddsEachAddressOnce()
     SaveNames("Dana L.", "dana.lee@example.com")
     Dim dialog = OpenOptions()

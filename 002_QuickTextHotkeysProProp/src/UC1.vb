@@ -1184,6 +1184,27 @@ EH:
         End If
     End Sub
 
+    Private Sub DataGridNames_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataGridNames.CurrentCellChanged
+        ' Mono: entered from the last row or in an empty list, its grid keeps the current cell on the
+        ' empty new row that it takes out for the new item, then cancels that item and adds two. With
+        ' no current cell it moves onto the new item.
+        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Me.DataGridNames.CurrentCell IsNot Nothing AndAlso Me.DataGridNames.CurrentCell.OwningRow.DataBoundItem Is Nothing Then Me.DataGridNames.CurrentCell = Nothing
+    End Sub
+
+    Private Sub DataGridNames_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridNames.CellEndEdit
+        ' Mono: its grid takes an edited new row as finished, adds another and cancels that on the
+        ' next cell, losing the text, and it adds a second row for the ItemAdded that committing a
+        ' DataView new row raises. So the row is committed here and that row given the next new item.
+        If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
+        Dim rowCount As Integer = Me.DataGridNames.Rows.Count
+        Me.BindingSource1.EndEdit()
+        If Me.DataGridNames.Rows.Count > rowCount Then
+            Me.BindingSource1.RaiseListChangedEvents = False
+            Me.BindingSource1.AddNew()
+            Me.BindingSource1.RaiseListChangedEvents = True
+        End If
+    End Sub
+
     Private Sub BindingNavigatorDeleteItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BindingNavigatorDeleteItem.Click
         If Me.DataGridNames.SelectedRows.Count > 0 Then
             ' The first selected row is removed on each pass. A row that cannot be removed is

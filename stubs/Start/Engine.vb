@@ -16,6 +16,9 @@ Public Module Program
   Public Sub Main()
     Application.EnableVisualStyles()
     Dim engine As New Engine
+    ' Like Outlook, an exception in an add-in's window is logged, not the end of the program. No message
+    ' box: Mono ends the program on an exception raised while another is handled.
+    AddHandler Application.ThreadException, Sub(s, e) engine.WriteToLog(Nothing, "Add-in error", e.Exception.ToString())
     Application.Run(engine.Start())
   End Sub
 End Module
