@@ -121,16 +121,17 @@ Namespace Microsoft.Office.Interop.Word
       ' Mono's SelectedRtf puts the first paragraph at the caret and the others after the caret's line,
       ' so the text goes in as it reads in a box of its own, then each character takes its font and colour.
       Using rich As New RichTextBox With {.Rtf = contents}
-        m_doc.Box.SelectedText = rich.Text
-        For i As Integer = 0 To rich.TextLength - 1
+        Dim text As String = rich.Text
+        m_doc.Box.SelectedText = text
+        For i As Integer = 0 To text.Length - 1
           ' Mono fails to format a line break alone on an empty line.
-          If rich.Text(i) = vbLf Then Continue For
+          If text(i) = vbLf Then Continue For
           rich.Select(i, 1)
           m_doc.Box.Select(Start + i, 1)
           m_doc.Box.SelectionFont = rich.SelectionFont
           m_doc.Box.SelectionColor = rich.SelectionColor
         Next
-        [End] = Start + rich.TextLength
+        [End] = Start + text.Length
       End Using
     End Sub
   End Class
