@@ -246,13 +246,17 @@ Public Class OptionsTests
       grid.BeginEdit(True)
       grid.EditingControl.Text = name
       If name.StartsWith("Grace") Then
-        ' Tab as Mono's message loop hands it to the focused cell editor.
+        ' Tab and Enter as Mono's message loop hands them to the focused cell editor.
         grid.EditingControl.PreProcessControlMessage(Message.Create(grid.EditingControl.Handle, &H100, New IntPtr(Keys.Tab), IntPtr.Zero))
       Else
         grid.CurrentCell = grid.Rows(row).Cells(1)
       End If
       grid.BeginEdit(True)
       grid.EditingControl.Text = name.Split(" "c)(0).ToLower() & "@example.org"
+      If name.StartsWith("Grace") Then grid.EditingControl.PreProcessControlMessage(Message.Create(grid.EditingControl.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero))
+      ' The new row, entered and left with nothing typed, adds nothing.
+      grid.CurrentCell = grid.Rows(grid.NewRowIndex).Cells(0)
+      grid.BeginEdit(True)
       grid.CurrentCell = grid.Rows(0).Cells(0)
     Next
     grid.ClearSelection()
@@ -260,7 +264,7 @@ Public Class OptionsTests
     PressTool(dialog, "BindingNavigatorDeleteItem")
     PressTool(dialog, "BindingNavigatorSaveItem")
     AssertEqual("chris.jones@example.com|alan@example.org", Emails(), "module's name list")
-    AssertTrue(IO.File.ReadAllText(NameListFile()).Contains("<Row1>Alan Turing</Row1>"), "saved list")
+    AssertTrue(IO.File.ReadAllText(NameListFile()).Contains("<Row1>Alan Turing</Row1>") And Not IO.File.ReadAllText(NameListFile()).Contains("<Row2>"), "saved list")
   End Sub
 
   <Test>

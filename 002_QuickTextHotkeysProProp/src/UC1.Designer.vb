@@ -6,6 +6,15 @@ Partial Class UC1
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
+            ' Mono: a disposed BindingSource stays on the name table's shared view, so a change there
+            ' stops at this closed page's grid before it reaches the next page's, and the new item the
+            ' grid keeps would show on the next page as a blank row above the new row.
+            If disposing AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then
+                Me.BindingSource1.RaiseListChangedEvents = False
+                For Each name As DataRowView In Me.BindingSource1
+                    If name.IsNew Then name.CancelEdit()
+                Next
+            End If
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If

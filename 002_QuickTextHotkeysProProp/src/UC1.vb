@@ -1188,13 +1188,34 @@ EH:
         ' Mono: entered from the last row or in an empty list, its grid keeps the current cell on the
         ' empty new row that it takes out for the new item, then cancels that item and adds two. With
         ' no current cell it moves onto the new item.
-        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Me.DataGridNames.CurrentCell IsNot Nothing AndAlso Me.DataGridNames.CurrentCell.OwningRow.DataBoundItem Is Nothing Then Me.DataGridNames.CurrentCell = Nothing
+        If Type.GetType("Mono.Runtime") Is Nothing OrElse Me.DataGridNames.CurrentCell Is Nothing Then Exit Sub
+        Dim item As DataRowView = CType(Me.DataGridNames.CurrentCell.OwningRow.DataBoundItem, DataRowView)
+        If item Is Nothing Then
+            Me.DataGridNames.CurrentCell = Nothing
+        ElseIf item.IsNew Then
+            ' Mono: leaving the new item's row outside editing cancels it, then starts another that the
+            ' move commits empty. Edited, the row is always left through DataGridNames_CellEndEdit.
+            Me.DataGridNames.BeginEdit(True)
+        ElseIf Me.DataGridNames.CurrentCell.OwningRow.IsNewRow Then
+            ' Mono: when code adds the first name to an empty list (Import), its grid enters the new row
+            ' before that name has a row and starts a new item that is left below the names. New rows
+            ' are off until a name is current.
+            Me.DataGridNames.AllowUserToAddRows = False
+        Else
+            ' Rows with neither a name nor an email are removed once left: so a new row left with nothing
+            ' typed, which DataGridNames_CellEndEdit commits, is dropped as the Windows grid cancels it.
+            Me.DataGridNames.AllowUserToAddRows = True
+            For Each row As DataRow In GlobalShared.m_NamesTable.Select("ISNULL(Name, '') + ISNULL(Email, '') = ''")
+                If row IsNot item.Row Then row.Delete()
+            Next
+        End If
     End Sub
 
     Private Sub DataGridNames_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridNames.CellEndEdit
         ' Mono: its grid takes an edited new row as finished, adds another and cancels that on the
         ' next cell, losing the text, and it adds a second row for the ItemAdded that committing a
-        ' DataView new row raises. So the row is committed here and that row given the next new item.
+        ' DataView new row raises. So the row is committed here, even with nothing typed, and that row
+        ' given the next new item.
         If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
         Dim rowCount As Integer = Me.DataGridNames.Rows.Count
         Me.BindingSource1.EndEdit()
