@@ -264,7 +264,8 @@ Public Class OptionsTests
     PressTool(dialog, "BindingNavigatorDeleteItem")
     PressTool(dialog, "BindingNavigatorSaveItem")
     AssertEqual("chris.jones@example.com|alan@example.org", Emails(), "module's name list")
-    AssertTrue(IO.File.ReadAllText(NameListFile()).Contains("<Row1>Alan Turing</Row1>") And Not IO.File.ReadAllText(NameListFile()).Contains("<Row2>"), "saved list")
+    Dim saved As String = IO.File.ReadAllText(NameListFile())
+    AssertTrue(saved.Contains("<Row1>Alan Turing</Row1>") And Not saved.Contains("<Row2>"), "saved list")
   End Sub
 
   <Test>
