@@ -212,7 +212,7 @@ Public Class OptionsTests
 
   <Test>
   Public Sub NameListTabEditsDeletesAndSaves()
-    SaveNames("Anna Berg", "anna.berg@example.org", "Bob Stone", "bob@example.com", "Cara Wu", "cara@example.com", "Dan Roe", "dan@example.com")
+    SaveNames("Anna Berg", "anna.berg@example.org", "Bob Stone", "bob@example.com", "Cara Wu", "cara@example.com", "Dan Roe", "dan@example.com", "Eve Park", "eve@example.com")
     Dim dialog = OpenOptions()
     Dim grid = Ctl(Of DataGridView)(dialog.Page, "DataGridNames")
     Ctl(Of TabControl)(dialog.Page, "tabControl1").SelectedIndex = 1
@@ -220,13 +220,16 @@ Public Class OptionsTests
     grid.BeginEdit(True)
     grid.EditingControl.Text = "Bobby Stone"
     grid.EndEdit()
-    grid.ClearSelection()
-    grid.Rows(0).Selected = True
+    ' A clicked cell is in editing (DataGridNames_CellClick): its row goes, the next row keeps its
+    ' text and is the one that the next Delete removes, and after the last row the one before it.
+    For Each row As Integer In {0, 1}
+      grid.CurrentCell = grid.Rows(row).Cells(0)
+      grid.BeginEdit(True)
+      PressTool(dialog, "BindingNavigatorDeleteItem")
+    Next
     PressTool(dialog, "BindingNavigatorDeleteItem")
-    grid.ClearSelection()
-    grid.Rows(1).Selected = True
-    grid.Rows(2).Selected = True
     PressTool(dialog, "BindingNavigatorDeleteItem")
+    AssertEqual(0, grid.CurrentCell.RowIndex, "current row")
     PressTool(dialog, "BindingNavigatorSaveItem")
     Dim saved As String = IO.File.ReadAllText(NameListFile())
     AssertTrue(saved.Contains("Bobby Stone") And saved.Contains("<DataNamesCount>1<"), "saved list: " & saved)

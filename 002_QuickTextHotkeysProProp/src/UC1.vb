@@ -1240,8 +1240,24 @@ EH:
             End While
         Else
             If Me.DataGridNames.Rows.Count > 0 Then
+                ' Mono: once the list has lost the current row, its grid moves to the next row before
+                ' removing it: an open cell's text is written into that next name, the name after it
+                ' becomes current, and the last but one leaves a blank row. The Windows grid leaves
+                ' editing without writing and keeps the next name, after the last the one before,
+                ' current. So the list is first set on the index that stays current (one less for the
+                ' last name), the grid has no current cell while the row goes and is then set on that
+                ' index; not in the new row, whose item leaving it commits.
+                Dim cell As Point = Me.DataGridNames.CurrentCellAddress
+                Dim mono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing AndAlso cell.Y >= 0 AndAlso cell.Y <> Me.DataGridNames.NewRowIndex
+                Dim row As Integer = cell.Y
+                If mono Then
+                    If row + 1 = Me.DataGridNames.NewRowIndex OrElse row + 1 = Me.DataGridNames.Rows.Count Then row -= 1
+                    BindingSource1.Position = row
+                    Me.DataGridNames.CurrentCell = Nothing
+                End If
                 Try
-                    BindingSource1.RemoveCurrent()
+                    If mono Then BindingSource1.RemoveAt(cell.Y) Else BindingSource1.RemoveCurrent()
+                    If mono Then Me.DataGridNames.CurrentCell = Me.DataGridNames.Rows(row).Cells(cell.X)
                 Catch ex As Exception
                 End Try
             End If
