@@ -1248,16 +1248,20 @@ EH:
                 ' last name), the grid has no current cell while the row goes and is then set on that
                 ' index; not in the new row, whose item leaving it commits.
                 Dim cell As Point = Me.DataGridNames.CurrentCellAddress
-                Dim mono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing AndAlso cell.Y >= 0 AndAlso cell.Y <> Me.DataGridNames.NewRowIndex
+                Dim byIndex As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing AndAlso cell.Y >= 0 AndAlso cell.Y <> Me.DataGridNames.NewRowIndex
                 Dim row As Integer = cell.Y
-                If mono Then
+                If byIndex Then
                     If row + 1 = Me.DataGridNames.NewRowIndex OrElse row + 1 = Me.DataGridNames.Rows.Count Then row -= 1
                     BindingSource1.Position = row
                     Me.DataGridNames.CurrentCell = Nothing
                 End If
                 Try
-                    If mono Then BindingSource1.RemoveAt(cell.Y) Else BindingSource1.RemoveCurrent()
-                    If mono Then Me.DataGridNames.CurrentCell = Me.DataGridNames.Rows(row).Cells(cell.X)
+                    If byIndex Then
+                        BindingSource1.RemoveAt(cell.Y)
+                        Me.DataGridNames.CurrentCell = Me.DataGridNames.Rows(row).Cells(cell.X)
+                    Else
+                        BindingSource1.RemoveCurrent()
+                    End If
                 Catch ex As Exception
                 End Try
             End If
