@@ -99,19 +99,22 @@ Public Class EditorTests
 
   <Test>
   Public Sub DoubleClickOpensTheRuleWithItsFields()
-    SaveRule(1, "Tag", "Ctrl-F7", "tagged", "Subject", more:="ToolbarButtonWanted=True;SendEmailWanted=True;PromptBeforeSend=True;AdoptFont=True")
+    SaveRule(1, "Tag", "Ctrl-F7", "tagged", "Subject", more:="ToolbarButtonWanted=True;SendEmailWanted=True;PromptBeforeSend=True;AdoptFont=True;DateFormat=yyyy-MM-dd;DateMonthMod=2")
+    SaveSetting(App, Section, "DateFormat", "dd.MM")
     StartHost()
     Dim rules = ShowRules()
     Dim shown As String = ""
     WhenShown(Function(f) f.Text = "Configure a Hotkey", Sub(f)
       Dim boxes = {"chkToolbarButtonWanted", "chkSendEmailWanted", "chkPromptBeforeSend", "ChkAdoptFont"}
       shown = String.Join("|", Ctl(Of Control)(f, "txtTitle").Text, Ctl(Of Control)(f, "lblHotkey").Text, Ctl(Of Control)(f, "RichTextBoxEx1").Text,
-        Ctl(Of RadioButton)(f, "optPlacementSubjectWanted").Checked And boxes.All(Function(b) Ctl(Of CheckBox)(f, b).Checked))
+        Ctl(Of RadioButton)(f, "optPlacementSubjectWanted").Checked And boxes.All(Function(b) Ctl(Of CheckBox)(f, b).Checked),
+        Ctl(Of ComboBox)(f, "cboDateFormat").Text, Ctl(Of NumericUpDown)(f, "NumMonth").Value)
       Click(f, "Cancel")
     End Sub)
     Grid(rules).RowSel = 1
     Raise(Grid(rules), "OnDoubleClick", EventArgs.Empty)
-    AssertEqual("Tag|Ctrl-F7|tagged|True", shown, "editor fields")
+    AssertEqual("Tag|Ctrl-F7|tagged|True|yyyy-MM-dd|2", shown, "editor fields")
+    AssertEqual("yyyy-MM-dd|2", Settings(1, "DateFormat", "DateMonthMod"), "rule's date values kept")
   End Sub
 
   <Test>
@@ -187,6 +190,12 @@ Public Class EditorTests
         Answer("Invalid Hotkey Combination", "OK")
         Click(c, "OK")
         stayed.Add(c.Visible)
+        For Each typed As String In {"", "Foo"}
+          Pick(c, True, False, typed)
+          Answer("Invalid Hotkey Combination", "OK")
+          Click(c, "OK")
+          stayed.Add(c.Visible)
+        Next
         Pick(c, True, False, "F12")
         Answer("Hotkey Already In Use", "OK")
         Click(c, "OK")
@@ -202,8 +211,8 @@ Public Class EditorTests
     End Sub)
     Grid(rules).RowSel = 1
     Click(rules, "Edit...")
-    AssertEqual("True|True", String.Join("|", stayed), "refusals keep the chooser open")
-    AssertEqual("Invalid Hotkey Combination:OK|Hotkey Already In Use:OK|Hotkey Already In Use:OK|" & Product & ":No", String.Join("|", m_answered), "messages")
+    AssertEqual("True|True|True|True", String.Join("|", stayed), "refusals keep the chooser open")
+    AssertEqual("Invalid Hotkey Combination:OK|Invalid Hotkey Combination:OK|Invalid Hotkey Combination:OK|Hotkey Already In Use:OK|Hotkey Already In Use:OK|" & Product & ":No", String.Join("|", m_answered), "messages")
     AssertEqual("Alt-F7", chosen, "taken hotkey (rule 2) accepted")
   End Sub
 
@@ -219,12 +228,16 @@ Public Class EditorTests
       Click(f, "OK")
       stayed = f.Visible
       title.Text = "Named"
+      Ctl(Of RichTextBox)(f, "RichTextBoxEx1").Text = ""
+      Answer(Product, "OK")
+      Click(f, "OK")
+      stayed = stayed And f.Visible
       Ctl(Of RichTextBox)(f, "RichTextBoxEx1").Text = "Text"
       Click(f, "OK")
     End Sub)
     Click(rules, "Add...")
     AssertTrue(stayed, "editor stays open")
-    AssertEqual(Product & ":OK", String.Join("|", m_answered), "asked for a title")
+    AssertEqual(Product & ":OK|" & Product & ":OK", String.Join("|", m_answered), "asked for a title, then for text")
     AssertEqual("4|Named", Settings(0, "HotkeyCount") & "|" & Settings(4, "Title"), "saved once named")
   End Sub
 
@@ -246,12 +259,18 @@ Public Class EditorTests
       Answer(Product, "Cancel")
       Click(f, "Cancel")
       stayed = f.Visible
+      Ctl(Of Control)(f, "txtTitle").Text = ""
+      Answer(Product, "Yes")
+      Answer(Product, "OK")
+      f.Close()
+      stayed = stayed And f.Visible
+      Ctl(Of Control)(f, "txtTitle").Text = "Renamed"
       Answer(Product, "Yes")
       f.Close()
     End Sub)
     Click(rules, "Edit...")
-    AssertTrue(stayed, "Cancel keeps the editor open")
-    AssertEqual(String.Join("|", {"No", "Cancel", "Yes"}.Select(Function(b) Product & ":" & b)), String.Join("|", m_answered), "asked once each time")
+    AssertTrue(stayed, "Cancel, and Yes with no title, keep the editor open")
+    AssertEqual(String.Join("|", {"No", "Cancel", "Yes", "OK", "Yes"}.Select(Function(b) Product & ":" & b)), String.Join("|", m_answered), "asked once each time")
     AssertEqual("Renamed", Settings(1, "Title"), "Yes saves the rule")
   End Sub
 

@@ -25,17 +25,20 @@ Public Class ModuleTests
     AssertEqual("Name,Email", String.Join(",", GlobalShared.m_NamesTable.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName)), "empty name list")
     CloseAll()
     StartHost()
-    AssertEqual("Ctrl-F5|Shift-F5|Alt-F5|D0", HotkeyList(), "rule hotkeys, then the edit hotkey")
+    AssertEqual("Ctrl-F5|Shift-F5|Alt-F5|F5", HotkeyList(), "rule hotkeys, then the edit hotkey")
   End Sub
 
   <Test>
   Public Sub ComposeWindowGetsButtonsOfRulesThatWantOne()
-    SaveRule(1, "Greeting", "F7", "Hello <FirstName>", more:="ToolbarButtonWanted=True")
+    SaveRule(1, "Greeting & <Co>", "F7", "Hello <FirstName>""", more:="ToolbarButtonWanted=True")
     SaveRule(2, "Other", "F8", "Bye")
     Dim compose = StartHost().NewMail()
-    AssertEqual("Greeting", String.Join("|", compose.ModuleButtonLabels()), "compose buttons")
+    AssertEqual("Greeting & <Co>", String.Join("|", compose.ModuleButtonLabels()), "compose buttons")
     Dim ribbon As String = GetSetting(App, "ElnetoSoftware", "RibbonQuickTextHotkeysProFrontTab", "")
-    AssertTrue(ribbon.Contains("id=""QuickTextHotkeysPro-1""") And ribbon.Contains("Insert into body: Hello ~FirstName~"), "ribbon XML: " & ribbon)
+    AssertTrue(ribbon.Contains("id=""QuickTextHotkeysPro-1""") And ribbon.Contains("Insert into body: Hello ~FirstName~~"), "ribbon XML: " & ribbon)
+    Dim xml As New Xml.XmlDocument
+    xml.LoadXml("<group>" & ribbon & "</group>")
+    AssertEqual("Greeting & <Co>", xml.SelectSingleNode("//button/@label").Value, "ribbon XML label")
     SaveSetting(App, Section, "ToolbarButtonWanted1", "False")
     Host.NewMail()
     AssertEqual("", GetSetting(App, "ElnetoSoftware", "RibbonQuickTextHotkeysProFrontTab", "x"), "ribbon XML with no button")
@@ -71,11 +74,11 @@ Public Class ModuleTests
 
   <Test>
   Public Sub DateTokensApplyMonthThenDayThenYear()
-    SaveRule(1, "Dates", "F7", "<Date;yyyy-MM-dd;Month=1;Day=-1;Year=2>|<date;dd.MM>|<Date;MM;Year=1>|<Time;HH:mm>|<Date;yyyy-MM-dd;Day=1>")
+    SaveRule(1, "Dates", "F7", "<Date;yyyy-MM-dd;Month=1;Day=-1;Year=2>|<date;dd.MM>|<Date;MM;Year=1>|<Time;HH:mm>|<Date;yyyy-MM-dd;Day=1>|<Time;HH|<Date;MM")
     Dim compose = StartHost().NewMail()
     Host.PressHotkey(Key(Keys.F7))
     Dim today As Date = Now
-    AssertEqual(String.Join("|", today.AddMonths(1).AddDays(-1).AddYears(2).ToString("yyyy-MM-dd"), today.ToString("dd.MM"), today.AddYears(1).ToString("MM"), today.ToString("HH:mm"), today.AddDays(1).ToString("yyyy-MM-dd")), compose.BodyBox.Text, "dates")
+    AssertEqual(String.Join("|", today.AddMonths(1).AddDays(-1).AddYears(2).ToString("yyyy-MM-dd"), today.ToString("dd.MM"), today.AddYears(1).ToString("MM"), today.ToString("HH:mm"), today.AddDays(1).ToString("yyyy-MM-dd"), "<Time;HH", "<Date;MM"), compose.BodyBox.Text, "dates, unclosed tokens kept")
   End Sub
 
   <Test>
@@ -236,6 +239,13 @@ Public Class ModuleTests
     Pump(1100)
     engine.MainWindow.ClickModuleButton(100)
     AssertTrue(engine.MainWindow.InlineEditor.Text.StartsWith("two "), "rule chosen after the Hot Key Button")
+
+    Dim before As String = engine.MainWindow.InlineEditor.Text
+    SaveSetting(App, Section, "HotkeyCount", "0")
+    WhenShown(Function(f) TypeOf f Is QuickTextHotkeysPro.frmGridRules, Sub(f) Click(f, "Run Selected Rule"))
+    Pump(1100)
+    engine.MainWindow.ClickModuleButton(100)
+    AssertEqual(before, engine.MainWindow.InlineEditor.Text, "Run with no rules runs none")
   End Sub
 
   <Test>

@@ -294,7 +294,7 @@ hell:
     Dim mySavedKeystroke As String
     boolEnableEditHotkey = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefEnableEditHotkey, 0)
     If boolEnableEditHotkey <> 0 Then
-      mySavedKeystroke = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "EditHotKeyKeystroke", "0")
+      mySavedKeystroke = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "EditHotKeyKeystroke", "F5")
       Dim myNewKeystroke As KeyStroke
       myNewKeystroke = ConvertToKeystroke(mySavedKeystroke)
       GlobalShared.m_engine.YSAddHotkey(Me, myNewKeystroke)
@@ -489,17 +489,19 @@ hell:
           Else
             mybuttonTextInspector = "Insert into body: " & Left(strNewFlattedTree, 50)
           End If
-          ' <, > and & would break the XML attribute, so the supertip has them replaced with '~'.
+          ' <, >, & and " would break the XML attribute, so the supertip has them replaced with '~'.
           mybuttonTextInspector = Replace(mybuttonTextInspector, "<", "~")
           mybuttonTextInspector = Replace(mybuttonTextInspector, ">", "~")
           mybuttonTextInspector = Replace(mybuttonTextInspector, "&", "~")
+          mybuttonTextInspector = Replace(mybuttonTextInspector, Chr(34), "~")
           'Now make button code.
           'button code
           Dim strbutton As String
           strbutton = "            <button" & vbCrLf
           ' Button ids are "QuickTextHotkeysPro-<index>", one per snippet.
           strbutton = strbutton & "              id=" & Chr(34) & "QuickTextHotkeysPro-" & tag & Chr(34) & vbCrLf
-          strbutton = strbutton & "              label=" & Chr(34) & mybuttonLabel & Chr(34) & vbCrLf
+          ' The label keeps the title as written, escaped for the XML attribute.
+          strbutton = strbutton & "              label=" & Chr(34) & System.Security.SecurityElement.Escape(mybuttonLabel) & Chr(34) & vbCrLf
           strbutton = strbutton & "              supertip=" & Chr(34) & mybuttonTextInspector & Chr(34) & vbCrLf
           strbutton = strbutton & "              tag=" & Chr(34) & "QuickTextHotkeysPro" & Chr(34) & vbCrLf
           strbutton = strbutton & "              size=" & Chr(34) & "large" & Chr(34) & vbCrLf
@@ -568,6 +570,7 @@ hell:
       If myForm.RunSelected <> 0 Then
         RunMultHotkeys(myForm.RunSelected)
       End If
+      myForm.Dispose()
       myForm = Nothing
 
     ElseIf buttonId = m_explorerAcknowledgedId Then
@@ -659,6 +662,7 @@ hell:
         If myForm.RunSelected <> 0 Then
           RunMultHotkeys(myForm.RunSelected)
         End If
+        myForm.Dispose()
         myForm = Nothing
         m_Hotkey_active = False
         Exit Function
@@ -997,9 +1001,11 @@ hell:
         Dim answer As InfoBox.InformationBoxResult
 
         CheckState = CheckState.Indeterminate
+        Dim promptIcon As New Icon(My.Application.Info.DirectoryPath & "\Images\ElnetoSoftware.ico")
         answer = InformationBox.Show("Send Email?", CheckState, "Quick Text Hotkeys Pro", InformationBoxButtons.YesNo, _
-         New Icon(My.Application.Info.DirectoryPath & "\Images\ElnetoSoftware.ico"), InformationBoxCheckBox.Show, _
+         promptIcon, InformationBoxCheckBox.Show, _
          InformationBoxOrder.TopMost)
+        promptIcon.Dispose()
 
         ' Ticking the box turns the prompt off for this snippet from now on; the Yes/No answer
         ' still decides this send.
@@ -1056,7 +1062,7 @@ hell:
     Dim strReplacementString As String
     Try
       ' Each pass takes the first token and replaces all identical copies, ignoring case. The loop
-      ' ends only when no "<Date;" is left, so every token needs a closing ">".
+      ' ends when no "<Date;" is left, or when the first one left has no closing ">".
       While Not blnFinished
         If strNewText.IndexOf("<Date;", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
           Dim intStart As Integer = strNewText.IndexOf("<Date;", StringComparison.InvariantCultureIgnoreCase)
@@ -1066,7 +1072,8 @@ hell:
           Dim intDayChange As Integer = 0
           Dim intYearChange As Integer = 0
           ' The token runs from "<Date;" to the first ">" after it, so the format itself must not
-          ' contain ">".
+          ' contain ">". A token left unclosed, such as a typo, stays as typed.
+          If strSuspectText.IndexOf(">") < 0 Then Exit While
           strSuspectText = strSuspectText.Substring(0, strSuspectText.IndexOf(">") + 1)
           Dim strDateFormat As String = GetDateFormat(strSuspectText, intMonthChange, intDayChange, intYearChange)
           ' Offsets are applied months first, then days, then years. Changing the order can change
@@ -1109,6 +1116,7 @@ hell:
           Dim intStart As Integer = strNewText.IndexOf("<Time;", StringComparison.InvariantCultureIgnoreCase)
           Dim strSuspectText As String = strNewText.Substring(intStart, strNewText.Length - intStart)
           Dim selectedTime As Date = Now
+          If strSuspectText.IndexOf(">") < 0 Then Exit While
           strSuspectText = strSuspectText.Substring(0, strSuspectText.IndexOf(">") + 1)
           Dim strTimeFormat As String = GetTimeFormat(strSuspectText)
           WriteToLog("RenameIt", "Replacement Time: " & selectedTime.ToString(strTimeFormat))
@@ -1163,6 +1171,7 @@ hell:
           ' The answer goes back through ReplacementText so the RTF pass can reuse it. An empty
           ' answer makes the next pass ask again.
           ReplacementText = myUserInputForm.UserInputText
+          myUserInputForm.Dispose()
         End If
 
         strNewText = Replace(strNewText, strSuspectText, ReplacementText, 1, -1, vbTextCompare)
@@ -1376,7 +1385,9 @@ hell:
                 ' The table is queried again after OK, so the replacement uses what the dialog
                 ' left in it.
                 NameListRow = GlobalShared.m_NamesTable.Select("Email ='" & Replace(strEmail, "'", "''") & "'")
+                myPromptForName.Dispose()
               Else
+                myPromptForName.Dispose()
                 Return ""
               End If
             End If
@@ -1405,7 +1416,9 @@ hell:
                 myPromptForName.ShowDialog()
                 If myPromptForName.DialogResult = System.Windows.Forms.DialogResult.OK Then
                   NameListRow = GlobalShared.m_NamesTable.Select("Email ='" & Replace(strEmail, "'", "''") & "'")
+                  myPromptForName.Dispose()
                 Else
+                  myPromptForName.Dispose()
                   Return ""
                 End If
               Else
@@ -1586,7 +1599,7 @@ hell:
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "ElnetoSoftware", "RibbonQuickTextHotkeysProFrontTabPreamble", strNewToolbarPreamble)
 
       ElseIf Me.User = "Brightlens1" Then
-        SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefHotkeyCount, 1)
+        SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefHotkeyCount, 2)
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "Title" & 1, "ITAR")
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "TextToInsert" & 1, " - ITAR DATA ENCLOSED")
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "TextToInsertIntoBody" & 1, vbCrLf & vbCrLf & "WARNING: This document contains technical data as defined in the ITAR and is subject to the export control laws of the U.S. Government. It may not be exported or transferred to any foreign person or foreign entity without prior written approval from Brightlens, Inc. and the U.S. State Department.")
@@ -2092,12 +2105,12 @@ hell:
     On Error GoTo hell
 
     ' Environment.TickCount turns negative after about 24.9 days of uptime. Masking with
-    ' Integer.MaxValue keeps the value in 0..2147483647, so the subtraction below compares like
-    ' with like.
+    ' Integer.MaxValue keeps the value in 0..2147483647; masking the difference below as well
+    ' keeps the time since the last press right when the masked value starts again at 0.
     Dim currTickCount As Integer = Environment.TickCount() And Integer.MaxValue
 
     ' 1. prevent duplicate entry as triggered by def and ac events.
-    If currTickCount - m_lastTickCount < 1000 Then
+    If ((currTickCount - m_lastTickCount) And Integer.MaxValue) < 1000 Then
       WriteToLog("QuickTextInsert", "Duplicate hotkeys detected, skipping..." & currTickCount & " vs " & m_lastTickCount)
 
       Exit Function

@@ -45,8 +45,11 @@ Partial Friend Class frmChooseHotkey
         ' get the keycode from selected item in the combobox
         Dim keyconverter As New KeysConverter
         ' Text is converted rather than SelectedItem, so text typed into the key box is used as
-        ' well.
-        If cboHotkey.Text <> "" Then keystrokeToAdd.KeyCode = keyconverter.ConvertFromString(cboHotkey.Text)
+        ' well. Text that is no key name shows no key.
+        Try
+            If cboHotkey.Text <> "" Then keystrokeToAdd.KeyCode = keyconverter.ConvertFromString(cboHotkey.Text)
+        Catch ex As Exception
+        End Try
 
         ' This builds the keystroke the same way cmdOK_Click does. Change both together so the
         ' preview matches what is validated.
@@ -75,8 +78,16 @@ Partial Friend Class frmChooseHotkey
 
         ' get the keycode from selected item in the combobox
         Dim keyconverter As New KeysConverter
-        keystrokeToValidate.KeyCode = keyconverter.ConvertFromString(cboHotkey.Text)
+        ' Text typed into the key box that is no key name leaves no key, which is refused below.
+        Try
+            keystrokeToValidate.KeyCode = keyconverter.ConvertFromString(cboHotkey.Text)
+        Catch ex As Exception
+        End Try
 
+        If keystrokeToValidate.KeyCode = System.Windows.Forms.Keys.None Then
+            MsgBox("A key must be chosen." & vbCr & vbCr & "Please choose a letter or function key.", MsgBoxStyle.OkOnly, "Invalid Hotkey Combination")
+            dataIsValid = False
+        End If
 
         ' validate for wrong hotkey combination - must use ctrl with characters
         If keystrokeToValidate.Alt = False And keystrokeToValidate.Ctrl = False And keystrokeToValidate.Shift = False Then

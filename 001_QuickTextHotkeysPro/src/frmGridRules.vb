@@ -229,7 +229,7 @@ L0:
 			' Reading past the end of the string throws. The empty Catch treats that as "no LF
 			' follows".
 			Try
-				If page.Substring(lineFeedLoc + 1, 1) = vbLf Then
+				If page.Substring(lineFeedLoc, 1) = vbLf Then
 					lineFeedLoc = lineFeedLoc + 1
 				End If
 			Catch
@@ -415,8 +415,8 @@ L0:
 
 	Private Sub cmdRunRule_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdRunRule.Click
 		' RunSelected takes the rule number in column 0, not the grid row. Close sets it to 0,
-		' which no rule uses, so 0 means nothing to run.
-		RunSelected = grdHotkeys(grdHotkeys.RowSel, 0)
+		' which no rule uses, so 0 means nothing to run; so does Run with no rule row selected.
+		If grdHotkeys.RowSel > 0 Then RunSelected = grdHotkeys(grdHotkeys.RowSel, 0)
 		Me.Close()
 	End Sub
 

@@ -363,6 +363,9 @@ ErrHandler:
         cboTimeFormat.Items.Add("H:mm")
         cboTimeFormat.Items.Add("HH:mm")
         cboTimeFormat.Text = GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", "TimeFormat", "h:mm tt")
+        NumMonth.Value = GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", "DateMonthMod", "0")
+        NumDay.Value = GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", "DateDayMod", "0")
+        NumYear.Value = GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", "DateYearMod", "0")
 
         ' BtnRenameAdd_Click relies on each item starting with its tag up to the first ">". The
         ' date and time items must keep the exact text "<Date;date format>" and "<Time;time
@@ -438,8 +441,10 @@ ErrHandler:
             Exit Sub
         ElseIf RichTextBoxEx1.Text = "" Then
             MsgBox(YSUtil_GetHelpForControl(m_langStrings, "|M0040"), , "Quick Text Hotkeys Pro")
+            Exit Sub
         ElseIf lblHotkey.Text = "" Then
             MsgBox("A hotkey must be chosen.", , "Quick Text Hotkeys Pro")
+            Exit Sub
         Else
             lastLineNumber = 4
             SaveSetting(YSUtil_GetAppTitle(), _
@@ -498,7 +503,7 @@ ErrHandler:
             End If
             lastLineNumber = 14
 
-            If hotK <> m_hotkeyKeystroke.ToString Then
+            If m_hotkeyKeystroke IsNot Nothing AndAlso hotK <> m_hotkeyKeystroke.ToString Then
                 MsgBox(YSUtil_GetHelpForControl(m_langStrings, "|M0020"), , YSUtil_GetHelpForControl(m_langStrings, "|M0019"))
             End If
 
@@ -697,7 +702,6 @@ ErrHandler:
     Private Sub frmManageHotkeys_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
 
-        m_langStrings = Nothing
         On Error GoTo ErrHandler
         Dim result As MsgBoxResult
 
@@ -720,6 +724,12 @@ ErrHandler:
                     ' without setting e.Cancel.
                     m_formClosing = True
                     cmdOk_Click(Me, New System.EventArgs())
+                    ' A rule that OK refuses, such as one without a title, keeps the form open
+                    ' with its edits.
+                    If m_result <> MsgBoxResult.Ok Then
+                        m_formClosing = False
+                        e.Cancel = True
+                    End If
 
                 Else
                     ' Choosing Cancel in the prompt keeps the form open with every edit intact.
@@ -736,6 +746,8 @@ ErrHandler:
 
         ' This is set on every pass through FormClosing, including when the close is canceled.
         QuickTextHotkeysShared.GlobalShared.m_GridRefresh = True
+        ' The strings are released only once the form really closes; OK and a canceled close still use them.
+        If Not e.Cancel Then m_langStrings = Nothing
 
         Exit Sub
 ErrHandler:

@@ -215,6 +215,7 @@ ErrHandler:
             frmManage.Engine = m_engine
             frmManage.ShowDialog()
             If frmManage.DialogResult = DialogResult.OK Then HaveChanges = True
+            frmManage.Dispose()
         End If
         ' The unnumbered keys act as a scratch record that the dialog edits. Here they are copied
         ' into a new numbered slot, count plus one. For example, with HotkeyCount at 4 every value
@@ -302,16 +303,16 @@ ErrHandler:
             SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefSendEmailWanted, s)
             s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefPromptBeforeSend & index.ToString, "False")
             SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefPromptBeforeSend, s)
-            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateFormat, "MM/dd/yyyy")
-            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateFormat & index.ToString, s)
-            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefTimeFormat, "h:mm tt")
-            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefTimeFormat & index.ToString, s)
-            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateMonthMod, "0")
-            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateMonthMod & index.ToString, s)
-            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateDayMod, "0")
-            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateDayMod & index.ToString, s)
-            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateYearMod, "0")
-            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateYearMod & index.ToString, s)
+            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateFormat & index.ToString, "MM/dd/yyyy")
+            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateFormat, s)
+            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefTimeFormat & index.ToString, "h:mm tt")
+            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefTimeFormat, s)
+            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateMonthMod & index.ToString, "0")
+            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateMonthMod, s)
+            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateDayMod & index.ToString, "0")
+            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateDayMod, s)
+            s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateYearMod & index.ToString, "0")
+            SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefDateYearMod, s)
             s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefHotkeyKeystroke & index.ToString, "F5")
             SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefHotkeyKeystroke, s)
             Dim frmManage As New frmManageHotkeys
@@ -350,6 +351,7 @@ ErrHandler:
                 s = GetSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefHotkeyKeystroke, "F5")
                 SaveSetting(CYSUtil.YSUtil_GetAppTitle, m_section, m_prefHotkeyKeystroke & editIndex.ToString, s)
             End If
+            frmManage.Dispose()
         End If
         ' Keeps a successful run from falling into the error handler.
         Return True
