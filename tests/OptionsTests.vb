@@ -67,6 +67,9 @@ Public Class OptionsTests
     AssertEqual("0|0|1|0|F9", String.Join("|", {"EnableEditHotkey", "EnableAutoSalutationOnReply", "EnablePromptForName", "EnableAutoNameList", "EditHotKeyKeystroke"}.Select(Function(k) GetSetting(App, Section, k, ""))), "saved options")
     AssertTrue(Not HotkeyList().Contains("F9"), "edit hotkey dropped: " & HotkeyList())
     AssertTrue(Not page.Dirty And Not dialog.ButtonApply.Enabled, "clean after Apply")
+    Ctl(Of CheckBox)(page, "ChkEnablePromptForName").Checked = False
+    dialog.ButtonOk.PerformClick()
+    AssertTrue(Not Ctl(Of CheckBox)(OpenOptions().Page, "ChkEnableAutoNameList").Checked, "auto name list loaded as saved")
   End Sub
 
   <Test>
@@ -138,7 +141,7 @@ Public Class OptionsTests
     Dim shown = Ctl(Of TextBox)(dialog.Page, "txtHotKey")
     WhenShown(Function(f) TypeOf f Is EngineHost.HotkeyChooser, Sub(f) Click(f, "Cancel"))
     Press(dialog, "cmdChooseHotkeys")
-    AssertEqual("F11", shown.Text, "Cancel keeps the hotkey")
+    AssertEqual("F5", shown.Text, "Cancel keeps the hotkey")
     WhenShown(Function(f) TypeOf f Is EngineHost.HotkeyChooser, Sub(f)
       Dim chooser = CType(f, EngineHost.HotkeyChooser)
       chooser.CtrlBox.Checked = True
@@ -190,7 +193,7 @@ Public Class OptionsTests
     IO.Directory.CreateDirectory(folder)
     Dim backup As String = IO.Path.Combine(folder, "Rules.xml")
     StartHost()
-    SaveRule(4, "Auto Salutation", "Ctrl-F6", "", rtf:="{\rtf1 Dear <FullName>\par}", more:="AdoptFont=True;ToolbarButtonWanted=False;SendEmailWanted=False;PromptBeforeSend=False")
+    SaveRule(4, "Auto Salutation", "Ctrl-F6", "", rtf:="{\rtf1 Dear <FullName>\par}", more:="AdoptFont=True;ToolbarButtonWanted=False;SendEmailWanted=False;PromptBeforeSend=False;DateYearMod=1")
     Dim dialog = OpenOptions()
     ChooseFile(backup, "Save")
     Press(dialog, "cmdBackup")
@@ -199,15 +202,24 @@ Public Class OptionsTests
 
     SaveSetting(App, Section, "Title1", "Changed")
     SaveSetting(App, Section, "RTFToInsert4", "")
+    SaveSetting(App, Section, "DateYearMod4", "0")
     SaveSetting(App, Section, "HotkeyCount", "2")
     SaveNames("Someone Else", "else@example.com")
     ChooseFile(backup, "Open")
     AnswerMessage(Product, "OK")
     AnswerMessage(Product, "OK")
     Press(dialog, "cmdRestore")
-    AssertEqual("4|Acknowledged Button|Auto Salutation|", String.Join("|", {"HotkeyCount", "Title1", "Title4", "TextToInsert4"}.Select(Function(k) GetSetting(App, Section, k, "?"))), "rules restored")
+    AssertEqual("4|Acknowledged Button|Auto Salutation||1", String.Join("|", {"HotkeyCount", "Title1", "Title4", "TextToInsert4", "DateYearMod4"}.Select(Function(k) GetSetting(App, Section, k, "?"))), "rules restored")
     AssertEqual("{\rtf1 Dear <FullName>\par}", GetSetting(App, Section, "RTFToInsert4", ""), "rich text restored")
     AssertEqual(names, IO.File.ReadAllText(NameListFile()), "name list restored")
+    ' An older backup, without FileVersion.
+    IO.File.WriteAllText(backup, IO.File.ReadAllText(backup).Replace("<FileVersion>7.1</FileVersion>", ""))
+    SaveSetting(App, Section, "Title1", "Changed")
+    ChooseFile(backup, "Open")
+    AnswerMessage(Product, "OK")
+    AnswerMessage(Product, "OK")
+    Press(dialog, "cmdRestore")
+    AssertEqual("Acknowledged Button", GetSetting(App, Section, "Title1", ""), "older backup restored")
   End Sub
 
   <Test>

@@ -287,16 +287,15 @@ EH:
 
         ' Stored values are CheckState numbers: 0 Unchecked, 1 Checked, 2 Indeterminate.
         chkEnableHotkey.CheckState = CInt(GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", m_prefEnableEditHotkey, "0"))
-        ' Loading this box as checked clears ChkEnableAutoNameList through its CheckedChanged
-        ' handler. No stored value is read for ChkEnableAutoNameList, so otherwise it keeps its
-        ' designer state, which is Checked.
+        ChkEnableAutoNameList.CheckState = CInt(GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", m_prefEnableAutoNameList, "0"))
+        ' Read after ChkEnableAutoNameList: loading this box as checked clears that box through
+        ' its CheckedChanged handler.
         ChkEnablePromptForName.CheckState = CInt(GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", m_prefEnablePromptForName, "0"))
 
         ChkEnableAutoSalutationOnReply.CheckState = CInt(GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", m_prefEnableAutoSalutationOnReply, "0"))
 
-        ' With nothing saved this shows F11, while Apply and backup fall back to F5. The first
-        ' Apply then sees the keystrokes as different and sends RefreshHotkey.
-        Dim prevKeystrokeString As String = GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", m_prefEditHotkeyKeystroke, "F11")
+        ' With nothing saved this shows F5, the default that Apply, backup and the module use.
+        Dim prevKeystrokeString As String = GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", m_prefEditHotkeyKeystroke, "F5")
         m_editHotkey = ConvertToKeystroke(prevKeystrokeString)
         txtHotKey.Text = YSUtil_GetHotkeyDisplayText(m_editHotkey)
         tabControl1.SelectedIndex = 0
@@ -420,7 +419,7 @@ EH:
             readStatus = ReadSettingsFromXML(tmpXML)
 
             WriteToLog("FetchSettingsFromNetworkLocation", "Read settings successfully: " & readStatus)
-            MsgBox("Successfully restored settings.  Outlook must now be restarted.", MsgBoxStyle.OkOnly, "Quick Text Hotkeys Pro")
+            If readStatus Then MsgBox("Successfully restored settings.  Outlook must now be restarted.", MsgBoxStyle.OkOnly, "Quick Text Hotkeys Pro")
         End If
 
         myFolder = YSUtil_GetAppDataFolder(False)    'get the users roaming data folder
@@ -480,7 +479,7 @@ EH:
         VersionField = ""
         FileVersion = False
         xmlNodeList = xmlDoc.GetElementsByTagName("FileVersion")
-        If Not xmlNodeList Is Nothing Then
+        If xmlNodeList.Count > 0 Then
             FileVersion = True
             ' The version is only logged; every file is parsed the same way.
             VersionField = xmlNodeList.Item(0).InnerText
@@ -540,12 +539,12 @@ EH:
                 WriteToLog("ReadSettingsFromXML", "Node.childNodes.length: " & xmlNode.ChildNodes.Count)
 
                 lineNumber = 30
-                ' Children are read by position, not by name. Positions 0 to 12 must match the
+                ' Children are read by position, not by name. Positions 0 to 13 must match the
                 ' order cmdBackup writes them: HotkeyKeystroke, Title, TextToInsert, RTFToInsert,
                 ' AdoptFont, PlacementWanted, ToolbarButtonWanted, SendEmailWanted,
-                ' PromptBeforeSend, DateFormat, TimeFormat, DateMonthMod, DateDayMod. The setting
-                ' key is the element name plus i, for example "Title3". A hotkey with fewer
-                ' children fails at its first missing index.
+                ' PromptBeforeSend, DateFormat, TimeFormat, DateMonthMod, DateDayMod, DateYearMod.
+                ' The setting key is the element name plus i, for example "Title3". A hotkey with
+                ' fewer children fails at its first missing index.
                 childNode = xmlNode.ChildNodes(0)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
                 id = childNode.InnerText
@@ -628,6 +627,12 @@ EH:
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(12)
+                WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
+                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                childNode = Nothing
+
+                childNode = xmlNode.ChildNodes(13)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
                 name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
                 Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
@@ -800,6 +805,10 @@ EH:
 EH:
         YSUtil_MsgBox("Warning: Could not write to file '" & fullPathName & "'.  Reason: " & Err.Description, MsgBoxResult.Ok, "QuickTextHotkeysPro.WriteToXMLFile")
         Err.Clear()
+        ' The writer is closed here too; closing can fail again on the same error, which is ignored.
+        On Error GoTo -1
+        On Error Resume Next
+        myTextWriter.Close()
         Return returnVal
     End Function
 
