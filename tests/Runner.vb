@@ -35,6 +35,9 @@ Public Module Runner
       Next
     Next
     Console.WriteLine(passed & " passed, " & failed & " failed")
+    ' Mono's registry writes a changed key out on a timer 3 s later; ending while one is queued can
+    ' abort the timer thread mid-sort, a fatal error (exit code 1) after every test passed.
+    Threading.Thread.Sleep(3500)
     Return If(failed = 0 AndAlso passed > 0, 0, 1)
   End Function
 
