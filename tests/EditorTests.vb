@@ -2,7 +2,7 @@ Imports C1.Win.C1FlexGrid
 Imports QuickTextHotkeysPro
 Imports Tests.OptionsTests
 
-''' <summary>The rules editor's jobs (14a rules grid, 14b rule editor and hotkey chooser).</summary>
+''' <summary>The rules editor's jobs: the rules grid, the rule editor and the hotkey chooser.</summary>
 Public Class EditorTests
   Private Const Product As String = "Quick Text Hotkeys Pro"
   Private ReadOnly m_answered As New List(Of String)

@@ -1,6 +1,6 @@
 Imports QuickTextHotkeysPro.QuickTextHotkeysShared
 
-''' <summary>The module's jobs (1 to 13 of JOBS.md), run through the start program.</summary>
+''' <summary>The module's jobs, run through the start program.</summary>
 Public Class ModuleTests
   Private Const Prompt As String = "Quick Text Hotkeys Pro - Name Not Found"
 

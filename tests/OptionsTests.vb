@@ -1,6 +1,6 @@
 Imports QuickTextHotkeysPro.QuickTextHotkeysShared
 
-''' <summary>The options page's jobs (15 to 20 of JOBS.md), through the engine's options dialog.</summary>
+''' <summary>The options page's jobs, through the engine's options dialog.</summary>
 Public Class OptionsTests
   Private Const Editor As String = "Configure a Hotkey"
   Private Const Product As String = "Quick Text Hotkeys Pro"
