@@ -1811,18 +1811,18 @@ hell:
         newHotkey.KeyCode = intHotkeyValue1
         ' Modifiers are bit flags, Shift=4, Ctrl=2, Alt=1, read from the highest down. Example: 6
         ' gives Shift and Ctrl; 5 gives Shift and Alt.
-        If intHotkeyMods1 >= 4 Then
+        If intHotkeyMods1 >= MOD_SHIFT Then
           newHotkey.Shift = True
-          intHotkeyMods1 = intHotkeyMods1 - 4
+          intHotkeyMods1 = intHotkeyMods1 - MOD_SHIFT
 
         End If
-        If intHotkeyMods1 >= 2 Then
+        If intHotkeyMods1 >= MOD_CONTROL Then
           newHotkey.Ctrl = True
-          intHotkeyMods1 = intHotkeyMods1 - 2
+          intHotkeyMods1 = intHotkeyMods1 - MOD_CONTROL
         End If
-        If intHotkeyMods1 >= 1 Then
+        If intHotkeyMods1 >= MOD_ALT Then
           newHotkey.Alt = True
-          intHotkeyMods1 = intHotkeyMods1 - 1
+          intHotkeyMods1 = intHotkeyMods1 - MOD_ALT
         End If
 
         SaveSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefHotkeyKeystroke & index, newHotkey.ToString)
@@ -2048,7 +2048,7 @@ hell:
     If Not (maWordDocument Is Nothing) Then
       Dim prot As Word.WdProtectionType
       prot = maWordDocument.ProtectionType
-      If prot = -1 Then
+      If prot = Word.WdProtectionType.wdNoProtection Then
         'Disable timer
         m_WaitForReplyEditTimer.Stop()
         WriteToLog("m_WaitForReplyEditTimer_Tick", "Process Auto Salutation")

@@ -303,7 +303,7 @@ Partial Friend Class frmChooseHotkey
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         ' Esc goes through the Cancel handler so the result is Cancel rather than the initial
         ' None.
-        If KeyAscii = 27 Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape Then
             cmdCancel_Click(cmdCancel, New System.EventArgs())
         End If
         eventArgs.KeyChar = Chr(KeyAscii)
