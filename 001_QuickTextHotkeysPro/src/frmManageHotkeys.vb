@@ -553,7 +553,7 @@ ErrHandler:
     Private Sub frmManageHotkeys_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
         ' Escape arrives as character 27 and goes through cmdCancel_Click. The resulting Close
         ' leads to the save prompt in FormClosing when there are unsaved edits.
-        Dim KeyAscii As Short = CShort(Asc(eventArgs.KeyChar))
+        Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         If KeyAscii = System.Windows.Forms.Keys.Escape Then
             cmdCancel_Click(cmdCancel, New System.EventArgs())
         End If

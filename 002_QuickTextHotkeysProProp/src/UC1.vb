@@ -375,7 +375,7 @@ EH:
     Private Function ConvertToHotkey(ByVal hotkeyValue As Integer, ByVal hotkeyMods As Integer) As KeyStroke
         Dim key As KeyStroke
         key = New KeyStroke
-        key.KeyCode = CType(hotkeyValue, Windows.Forms.Keys)
+        key.KeyCode = hotkeyValue
 
         ' Mods are a bit set: Alt 1, Ctrl 2, Shift 4. Subtracting from the highest flag down
         ' decodes values 0 to 7. For example, 5 gives Shift, leaving 1, which gives Alt.
@@ -961,9 +961,9 @@ EH:
         Try
             Me.DataGridNames.EndEdit()
 
-            Dim outlookApplication As Outlook.Application = CType(GlobalShared.m_host.OutlookApplication, Outlook.Application)
-            Dim oOlNs As Outlook.NameSpace = CType(outlookApplication.GetNamespace("MAPI"), Outlook.NameSpace)
-            Dim subRoot As Redemption.RDOSession = CType(CreateObject("SSOutlook.SSRDOSession"), Redemption.RDOSession)
+            Dim outlookApplication As Outlook.Application = GlobalShared.m_host.OutlookApplication
+            Dim oOlNs As Outlook.NameSpace = outlookApplication.GetNamespace("MAPI")
+            Dim subRoot As Redemption.RDOSession = CreateObject("SSOutlook.SSRDOSession")
             ' Handing Outlook's MAPIOBJECT to the Redemption session makes it use the profile
             ' Outlook is already logged on to.
             subRoot.MAPIOBJECT = oOlNs.MAPIOBJECT
@@ -1128,7 +1128,7 @@ EH:
             Loop
 
             'Get own info at the end so that it overwites others if in list
-            Dim currentUser As Redemption.SafeCurrentUser = CType(CreateObject("SSOutlook.SSSafeCurrentUser"), Redemption.SafeCurrentUser)
+            Dim currentUser As Redemption.SafeCurrentUser = CreateObject("SSOutlook.SSSafeCurrentUser")
             Dim uEmail As String = currentUser.SMTPAddress
             Dim uName As String = currentUser.Name
 
@@ -1198,7 +1198,7 @@ EH:
         ' empty new row that it takes out for the new item, then cancels that item and adds two. With
         ' no current cell it moves onto the new item.
         If Type.GetType("Mono.Runtime") Is Nothing OrElse Me.DataGridNames.CurrentCell Is Nothing Then Exit Sub
-        Dim item As DataRowView = CType(Me.DataGridNames.CurrentCell.OwningRow.DataBoundItem, DataRowView)
+        Dim item As DataRowView = Me.DataGridNames.CurrentCell.OwningRow.DataBoundItem
         If item Is Nothing Then
             Me.DataGridNames.CurrentCell = Nothing
         ElseIf item.IsNew Then
