@@ -463,8 +463,7 @@ hell:
       Dim mybuttonLabel As String
       Dim intNumButtons As Integer = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefHotkeyCount, 0)
       Dim mybuttonTextInspector As String
-      Dim strNewFlattedTree As String
-      Dim strTitle As String
+      Dim strTextToInsert As String
       Dim strPlacementWanted As String
       Dim blnCreateToolBar As String = False
       Dim strNewToolbar As String = ""
@@ -478,16 +477,15 @@ hell:
 
           'If yes, new tree
           mybuttonLabel = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefTitle & tag, "Quick Text")
-          ' strTitle holds the placement here; the supertip says "subject" only when the placement
-          ' is exactly "Subject".
-          strTitle = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefPlacementWanted & tag, "Current Position")
-          strNewFlattedTree = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefTextToInsert & tag, "")
+          ' The supertip says "subject" only when the placement is exactly "Subject".
+          strPlacementWanted = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefPlacementWanted & tag, "Current Position")
+          strTextToInsert = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefTextToInsert & tag, "")
 
-          If strTitle = "Subject" Then
+          If strPlacementWanted = "Subject" Then
             ' The preview is cut to the first 50 characters of the stored text.
-            mybuttonTextInspector = "Insert into subject: " & Left(strNewFlattedTree, 50)
+            mybuttonTextInspector = "Insert into subject: " & Left(strTextToInsert, 50)
           Else
-            mybuttonTextInspector = "Insert into body: " & Left(strNewFlattedTree, 50)
+            mybuttonTextInspector = "Insert into body: " & Left(strTextToInsert, 50)
           End If
           ' <, >, & and " would break the XML attribute, so the supertip has them replaced with '~'.
           mybuttonTextInspector = Replace(mybuttonTextInspector, "<", "~")
@@ -590,31 +588,31 @@ hell:
       End If
 
     ElseIf buttonId = m_explorerThanksId Then
-      Dim intAckRuleId As Integer = GlobalShared.FindRule("Thanks Button")
+      Dim intThanksRuleId As Integer = GlobalShared.FindRule("Thanks Button")
 
-      If intAckRuleId <> 0 Then
-        RunMultHotkeys(intAckRuleId)
+      If intThanksRuleId <> 0 Then
+        RunMultHotkeys(intThanksRuleId)
       Else
         'Rule doesn't exist so create it
         GlobalShared.AddRule("Thanks Button", False)
 
         'It should be 1 but just in case the user created it manually look up the number.
-        intAckRuleId = GlobalShared.FindRule("Thanks Button")
-        If intAckRuleId <> 0 Then RunMultHotkeys(intAckRuleId)
+        intThanksRuleId = GlobalShared.FindRule("Thanks Button")
+        If intThanksRuleId <> 0 Then RunMultHotkeys(intThanksRuleId)
       End If
 
     ElseIf buttonId = m_explorerDateTimeId Then
-      Dim intAckRuleId As Integer = GlobalShared.FindRule("Date Time Button")
+      Dim intDateTimeRuleId As Integer = GlobalShared.FindRule("Date Time Button")
 
-      If intAckRuleId <> 0 Then
-        RunMultHotkeys(intAckRuleId)
+      If intDateTimeRuleId <> 0 Then
+        RunMultHotkeys(intDateTimeRuleId)
       Else
         'Rule doesn't exist so create it
         GlobalShared.AddRule("Date Time Button", False)
 
         'It should be 1 but just in case the user created it manually look up the number.
-        intAckRuleId = GlobalShared.FindRule("Date Time Button")
-        If intAckRuleId <> 0 Then RunMultHotkeys(intAckRuleId)
+        intDateTimeRuleId = GlobalShared.FindRule("Date Time Button")
+        If intDateTimeRuleId <> 0 Then RunMultHotkeys(intDateTimeRuleId)
       End If
 
     Else
@@ -716,7 +714,7 @@ hell:
   ''' steps run under On Error Resume Next can fail without making it False.
   ''' </summary>
   Private Function QuickTextInsert(ByVal index As Integer, Optional ByVal theHotkey As KeyStroke = Nothing) As Boolean
-    Dim flag As Boolean
+    Dim blnInserted As Boolean
     Dim strTextRTF, strText, strDateFormat, strTimeFormat As String
 
     On Error GoTo hell
@@ -758,15 +756,15 @@ hell:
     ' Placement is matched with Contains, so one value can name several targets. Example:
     ' "SubjectAfter AND Insert Before Next Email Header" appends to the subject and also inserts
     ' into the body.
-    Dim title As String = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefPlacementWanted & index, "Current Position")
-    If title.Contains("Subject") Then
+    Dim placementWanted As String = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefPlacementWanted & index, "Current Position")
+    If placementWanted.Contains("Subject") Then
       ' From here on, errors are skipped rather than reported, so a missing window leaves the
       ' subject untouched without a message.
       On Error Resume Next
 
-      Dim okMapiObject As Outlook.Application = GlobalShared.m_engine.olApp
+      Dim olApp As Outlook.Application = GlobalShared.m_engine.olApp
 
-      Dim InspectorActive As Outlook.Inspector = okMapiObject.ActiveInspector()
+      Dim InspectorActive As Outlook.Inspector = olApp.ActiveInspector()
       If InspectorActive Is Nothing Then
         Dim olExplorer As Outlook.Explorer = GlobalShared.m_engine.olApp.ActiveExplorer
         ' With no open compose window, the inline reply in the reading pane is used.
@@ -784,7 +782,7 @@ hell:
         If intpos = 0 Then
           ' "SubjectAfter" appends. Any other placement containing "Subject", including "Subject"
           ' and "SubjectBefore", prepends.
-          If title.Contains("SubjectAfter") Then
+          If placementWanted.Contains("SubjectAfter") Then
             .Subject = strSubject & strText
           Else
             .Subject = strText & strSubject
@@ -793,7 +791,7 @@ hell:
       End With
 
       InspectorActive = Nothing
-      okMapiObject = Nothing
+      olApp = Nothing
 
       WriteToLog("Hotkey", "Inserted text into Subject: " & strText)
     End If
@@ -803,10 +801,10 @@ hell:
     Dim mybodyFormat As OlBodyFormat
 
     ' "Subject" alone matches none of these, so subject-only snippets skip the body step.
-    If title.Contains("Current Position") Or title.Contains("Top Of Body") Or title.Contains("Bottom Of Body") Or title.Contains("Insert Before Next Email Header") Then
+    If placementWanted.Contains("Current Position") Or placementWanted.Contains("Top Of Body") Or placementWanted.Contains("Bottom Of Body") Or placementWanted.Contains("Insert Before Next Email Header") Then
       ' When the subject also gets text, the body text comes from TextToInsertIntoBody as stored.
       ' The entity decoding and placeholder passes above are not applied to it.
-      If title.Contains("Subject") Then strText = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefTextToInsertIntoBody & index, "")
+      If placementWanted.Contains("Subject") Then strText = GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", m_prefTextToInsertIntoBody & index, "")
 
       'Determine if we need to use SendKeys first
       Dim blnUseSendKeys As Boolean = False
@@ -903,14 +901,14 @@ hell:
           Dim objParse As CInspectorText = New CInspectorText()
 
           ' The body gets text at one place only: the first placement that matches, in this order.
-          If title.Contains("Current Position") Then
-            flag = objParse.InsertTextAtCurrentPosition(InspectorActive, strText, strTextRTF, mybodyFormat, maWordDocument, AdoptFont)
-          ElseIf title.Contains("Top Of Body") Then
-            flag = objParse.InsertTextAtStart(InspectorActive, strText, strTextRTF, mybodyFormat, maWordDocument, AdoptFont)
-          ElseIf title.Contains("Bottom Of Body") Then
-            flag = objParse.InsertTextAtEnd(InspectorActive, strText, strTextRTF, mybodyFormat, maWordDocument, AdoptFont)
-          ElseIf title.Contains("Insert Before Next Email Header") Then
-            flag = objParse.InsertTextBeforeNextEmailHeader(InspectorActive, strText, strTextRTF, mybodyFormat, maWordDocument, AdoptFont)
+          If placementWanted.Contains("Current Position") Then
+            blnInserted = objParse.InsertTextAtCurrentPosition(InspectorActive, strText, strTextRTF, mybodyFormat, maWordDocument, AdoptFont)
+          ElseIf placementWanted.Contains("Top Of Body") Then
+            blnInserted = objParse.InsertTextAtStart(InspectorActive, strText, strTextRTF, mybodyFormat, maWordDocument, AdoptFont)
+          ElseIf placementWanted.Contains("Bottom Of Body") Then
+            blnInserted = objParse.InsertTextAtEnd(InspectorActive, strText, strTextRTF, mybodyFormat, maWordDocument, AdoptFont)
+          ElseIf placementWanted.Contains("Insert Before Next Email Header") Then
+            blnInserted = objParse.InsertTextBeforeNextEmailHeader(InspectorActive, strText, strTextRTF, mybodyFormat, maWordDocument, AdoptFont)
           End If
 
           objParse = Nothing
@@ -921,7 +919,7 @@ hell:
         InspectorActive = Nothing
       End If
 
-      WriteToLog("Hotkey", "Inserted " & mybodyFormat.ToString & " at " & title & ": " & flag.ToString)
+      WriteToLog("Hotkey", "Inserted " & mybodyFormat.ToString & " at " & placementWanted & ": " & blnInserted.ToString)
 
     End If
 
@@ -930,8 +928,8 @@ hell:
     If GetSetting(CYSUtil.YSUtil_GetAppTitle, "QuickTextHotkeysPro", "SendEmailWanted" & index, "False") Then
       'Send Email
       Dim InspectorActive As Outlook.Inspector
-      Dim okMapiObject As Outlook.Application = GlobalShared.m_engine.olApp
-      InspectorActive = okMapiObject.ActiveInspector()
+      Dim olApp As Outlook.Application = GlobalShared.m_engine.olApp
+      InspectorActive = olApp.ActiveInspector()
       If InspectorActive Is Nothing Then
         Dim olExplorer As Outlook.Explorer = GlobalShared.m_engine.olApp.ActiveExplorer
         InspectorActive = olExplorer.ActiveInlineResponse.GetInspector
@@ -951,7 +949,7 @@ hell:
       StartTimer()
 
       InspectorActive = Nothing
-      okMapiObject = Nothing
+      olApp = Nothing
     End If
 
     QuickTextInsert = True
@@ -987,7 +985,7 @@ hell:
   ''' <summary>
   ''' Does the deferred send. The timer is stopped first, so one request sends at most once.
   ''' </summary>
-  Private Sub m_ExplorerButtonClickTimer_TimerTick() Handles m_HotkeySendEmailTimer.TimerTick
+  Private Sub m_HotkeySendEmailTimer_TimerTick() Handles m_HotkeySendEmailTimer.TimerTick
     Try
       m_HotkeySendEmailTimer.StopTimer()
 
@@ -1304,7 +1302,7 @@ hell:
     Dim NameListStructure As GlobalShared.NamesStut
     Dim ActiveMailItem As Outlook.MailItem
     Dim ActiveInspector As Outlook.Inspector
-    Dim InlineResponse As Outlook.Recipients
+    Dim olRecipients As Outlook.Recipients
 
     Dim olExplorer As Outlook.Explorer
 
@@ -1317,8 +1315,8 @@ hell:
     'Replace user email with email address
     Try
       If strNewText.Contains("<FirstName>") Or strNewText.Contains("<LastName>") Or strNewText.Contains("<FullName>") Then
-        Dim mymailItem As Outlook.Application = GlobalShared.m_engine.olApp
-        ActiveInspector = mymailItem.ActiveInspector
+        Dim olApp As Outlook.Application = GlobalShared.m_engine.olApp
+        ActiveInspector = olApp.ActiveInspector
 
         If ActiveInspector Is Nothing Then
           olExplorer = GlobalShared.m_engine.olApp.ActiveExplorer
@@ -1335,9 +1333,9 @@ hell:
         Else
           ' Resolving first makes the first recipient's address entry and type readable.
           ActiveMailItem.Recipients.ResolveAll()
-          InlineResponse = ActiveMailItem.Recipients
-          If InlineResponse.Count Then
-            AddressEntry = InlineResponse.Item(1).AddressEntry
+          olRecipients = ActiveMailItem.Recipients
+          If olRecipients.Count Then
+            AddressEntry = olRecipients.Item(1).AddressEntry
             Try
               strEmail = AddressEntry.Address
               ' "EX" entries do not hold an SMTP address, so GetSMTPAddress supplies one that can
@@ -1508,15 +1506,15 @@ hell:
     ' Handing over Outlook's MAPIOBJECT lets the RDO session share Outlook's logon.
     Session.MAPIOBJECT = objOLNameSpace.MAPIOBJECT
 
-    Dim sender As Redemption.RDOMail
-    sender = Session.GetRDOObjectFromOutlookObject(olItem)
+    Dim mail As Redemption.RDOMail
+    mail = Session.GetRDOObjectFromOutlookObject(olItem)
 
     Dim recipient As Redemption.RDORecipient
-    recipient = sender.Recipients.Item(1)
+    recipient = mail.Recipients.Item(1)
     GetSMTPAddress = recipient.SMTPAddress
 
     recipient = Nothing
-    sender = Nothing
+    mail = Nothing
     Session = Nothing
     objOLNameSpace = Nothing
     Exit Function
@@ -1863,15 +1861,15 @@ hell:
       Dim myDocument As New XmlDocument
       myDocument.Load(FilePath)
 
-      Dim rowCount As New Integer
+      Dim rowIndex As Integer
       Dim selectedRows As XmlNodeList
 
-      rowCount = 0
+      rowIndex = 0
 
-      Dim iBook As Integer = myDocument.SelectSingleNode("/DataNames/DataNamesCount").InnerText
+      Dim rowCount As Integer = myDocument.SelectSingleNode("/DataNames/DataNamesCount").InnerText
 
-      For rowCount = 0 To iBook - 1
-        selectedRows = myDocument.SelectNodes("/DataNames/Data/Row" & rowCount)
+      For rowIndex = 0 To rowCount - 1
+        selectedRows = myDocument.SelectNodes("/DataNames/Data/Row" & rowIndex)
 
         Dim rowAdd As DataRow = dtReturntable.NewRow
         rowAdd("Name") = selectedRows.Item(0).InnerText

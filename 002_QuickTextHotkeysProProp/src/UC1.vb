@@ -456,11 +456,9 @@ EH:
         Dim childNode As Xml.XmlNode
         Dim hotkeyCount As Integer
 
-        Dim id As String
+        Dim keystroke As String
         Dim title As String
-        Dim name As String
         Dim numFields As Integer
-        Dim Str As String
         Dim value As String
 
         Dim FileVersion As Boolean
@@ -495,8 +493,8 @@ EH:
 
         lineNumber = 16
         xmlNodeList = xmlDoc.GetElementsByTagName(m_prefEditHotkeyKeystroke)
-        Str = xmlNodeList.Item(0).InnerText
-        Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", m_prefEditHotkeyKeystroke, Str)
+        keystroke = xmlNodeList.Item(0).InnerText
+        Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", m_prefEditHotkeyKeystroke, keystroke)
         xmlNodeList = Nothing
 
         lineNumber = 18
@@ -547,8 +545,8 @@ EH:
                 ' fewer children fails at its first missing index.
                 childNode = xmlNode.ChildNodes(0)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                id = childNode.InnerText
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, id)
+                keystroke = childNode.InnerText
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, keystroke)
                 childNode = Nothing
 
                 lineNumber = 36
@@ -563,79 +561,79 @@ EH:
                 lineNumber = 38
                 childNode = xmlNode.ChildNodes(2)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 lineNumber = 40
                 childNode = xmlNode.ChildNodes(3)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 lineNumber = 42
                 childNode = xmlNode.ChildNodes(4)
                 WriteToLog("ReadSettingsFromXML", "Typename(childNode): " & TypeName(childNode))
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 lineNumber = 44
                 childNode = xmlNode.ChildNodes(5)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 lineNumber = 45
                 childNode = xmlNode.ChildNodes(6)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(7)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(8)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(9)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(10)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(11)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(12)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
                 childNode = xmlNode.ChildNodes(13)
                 WriteToLog("ReadSettingsFromXML", childNode.Name & i & ": " & childNode.InnerText)
-                name = childNode.InnerText.Replace("&CrLf;", vbCrLf)
-                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, name)
+                value = childNode.InnerText.Replace("&CrLf;", vbCrLf)
+                Call SaveSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", childNode.Name & i, value)
                 childNode = Nothing
 
             End If
@@ -963,15 +961,15 @@ EH:
 
             Dim outlookApplication As Outlook.Application = GlobalShared.m_host.OutlookApplication
             Dim oOlNs As Outlook.NameSpace = outlookApplication.GetNamespace("MAPI")
-            Dim subRoot As Redemption.RDOSession = CreateObject("SSOutlook.SSRDOSession")
+            Dim rdoSession As Redemption.RDOSession = CreateObject("SSOutlook.SSRDOSession")
             ' Handing Outlook's MAPIOBJECT to the Redemption session makes it use the profile
             ' Outlook is already logged on to.
-            subRoot.MAPIOBJECT = oOlNs.MAPIOBJECT
+            rdoSession.MAPIOBJECT = oOlNs.MAPIOBJECT
             oOlNs = Nothing
             outlookApplication = Nothing
 
             'Get info from Outlook Contacts
-            Dim rdoContacts As Redemption.RDOAddressList = subRoot.AddressBook.AddressLists().Item("Contacts")
+            Dim rdoContacts As Redemption.RDOAddressList = rdoSession.AddressBook.AddressLists().Item("Contacts")
             Dim iCntr As Integer
             Dim ctcCount As Integer = rdoContacts.AddressEntries.Count
             iCntr = 1
@@ -1034,10 +1032,10 @@ EH:
             Loop
 
             'Get info from Exchange Address Book
-            Dim curCount As Integer = subRoot.AddressBook.GAL.AddressEntries.Count
+            Dim curCount As Integer = rdoSession.AddressBook.GAL.AddressEntries.Count
             iCntr = 1
             Do While iCntr <= curCount
-                Dim currentContact As Redemption.RDOAddressEntry = subRoot.AddressBook.GAL.AddressEntries.Item(iCntr)
+                Dim currentContact As Redemption.RDOAddressEntry = rdoSession.AddressBook.GAL.AddressEntries.Item(iCntr)
                 Dim theAddress As GlobalShared.NamesStut
                 Dim ctcKey As String
                 Dim ctcName As String
@@ -1081,10 +1079,10 @@ EH:
             Loop
 
             'Get info from Exchange Personal Address Book
-            Dim pabCount As Integer = subRoot.AddressBook.PAB.AddressEntries.Count
+            Dim pabCount As Integer = rdoSession.AddressBook.PAB.AddressEntries.Count
             iCntr = 1
             Do While iCntr <= pabCount
-                Dim currentContact As Redemption.RDOAddressEntry = subRoot.AddressBook.PAB.AddressEntries.Item(iCntr)
+                Dim currentContact As Redemption.RDOAddressEntry = rdoSession.AddressBook.PAB.AddressEntries.Item(iCntr)
                 Dim theAddress As GlobalShared.NamesStut
                 Dim ctcKey As String
                 Dim ctcName As String
