@@ -306,8 +306,6 @@ hell:
   ''' the names table.
   ''' </summary>
   Private Function YSExplorerOpen(ByVal explorer As Outlook.Explorer) As Integer Implements IModuleAPI.YSExplorerOpen
-    Dim explorerConverted As Outlook.Explorer
-
     On Error GoTo hell
 
     ' Campaign Encrypt Explorer Toolbar Button
@@ -795,8 +793,6 @@ hell:
 
       WriteToLog("Hotkey", "Inserted text into Subject: " & strText)
     End If
-    Dim myfontAdopted As Boolean = False
-    Dim myBodytext As String = ""  'For Send Keys
 
     Dim mybodyFormat As OlBodyFormat
 
@@ -1146,7 +1142,6 @@ hell:
     Dim intStart As Integer
     Dim intMiddle As Integer
     Dim strCenterText As String
-    Dim strDefaultText As String
     Dim myUserInputForm As frmUserInput
     Dim strNewText As String = InputText
     Try
@@ -1160,10 +1155,9 @@ hell:
           intMiddle = strSuspectText.IndexOf(";", StringComparison.InvariantCultureIgnoreCase)
           strCenterText = strSuspectText.Substring(intMiddle, strSuspectText.Length - intMiddle)
           strCenterText = strCenterText.Substring(1, strCenterText.IndexOf(">") - 1)
-          strDefaultText = strCenterText
 
           myUserInputForm = New frmUserInput
-          myUserInputForm.DefaultText = strDefaultText
+          myUserInputForm.DefaultText = strCenterText
           myUserInputForm.ShowDialog()
 
           ' The answer goes back through ReplacementText so the RTF pass can reuse it. An empty
@@ -1295,7 +1289,6 @@ hell:
   Private Function DoNameReplacement(ByVal InputText As String, ByRef Firstname As String, ByRef LastName As String, ByVal CheckForName _
   As Boolean) As String
     Dim AddressEntry As Outlook.AddressEntry = Nothing
-    Dim Recipient As Outlook.Recipient
     Dim strNewText As String = InputText
     Dim strEmail As String = String.Empty
     Dim NamesStringSplit() As String = Nothing
@@ -1306,11 +1299,9 @@ hell:
 
     Dim olExplorer As Outlook.Explorer
 
-    Dim strReturn As String = ""
     NameListStructure = New GlobalShared.NamesStut
     Dim NameListRow As System.Data.DataRow()
     Dim Fullname As String
-    Dim strExchageDN As String = ""
 
     'Replace user email with email address
     Try

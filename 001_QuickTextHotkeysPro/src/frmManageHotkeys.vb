@@ -652,10 +652,9 @@ ErrHandler:
         End Select
 
 
-        Dim pos As Integer = RichTextBoxEx1.SelectionStart
         ' Paste inserts at the caret and replaces any selection. Whatever the clipboard held
         ' before is overwritten, and the clipboard is left empty.
-        Clipboard.SetText(String.Format("{0}", sorceText))
+        Clipboard.SetText(sorceText)
         RichTextBoxEx1.Paste()
         Clipboard.Clear()
 
