@@ -105,12 +105,12 @@ Public Class frmGridRules
 		'Fill the grid.- grdHotkeys
 		'**************************************************************************
 
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 
 		InitializeGrid()
 
 		' A missing count gives "0", so the loop below runs no times and only the header row
-		' remains. A stored value that is not a number raises an error, which goes to L0.
+		' remains. A stored value that is not a number raises an error, which goes to ErrHandler.
 		Dim HotkeyCount As Integer = GetSetting(YSUtil_GetAppTitle(), "QuickTextHotkeysPro", "HotkeyCount", "0")
 		Dim iCount As Integer
 		Dim strEntry As String
@@ -159,7 +159,7 @@ Public Class frmGridRules
 			cmdDelete.Enabled = True
 		End If
 		Exit Sub
-L0:
+ErrHandler:
 		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "QuickTextHotkeysPro.FillGrid")
 	End Sub
 
@@ -252,7 +252,7 @@ L0:
 
 	Private Sub grdHotkeys_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles grdHotkeys.DoubleClick
 
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 
 		Dim lngRow As Integer
 
@@ -267,13 +267,13 @@ L0:
 		GridRefreshTimer.Enabled = True
 
 		Exit Sub
-L0:
+ErrHandler:
 		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "QuickTextHotkeysPro.grdHotkeys.DoubleClick")
 
 	End Sub
 
 	Private Sub cmdAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdAdd.Click
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 
 		Me.TopMost = False
 
@@ -283,13 +283,13 @@ L0:
 		GridRefreshTimer.Enabled = True
 
 		Exit Sub
-L0:
+ErrHandler:
 		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "QuickTextHotkeysPro.cmdAdd_Click")
 
 	End Sub
 
 	Private Sub cmdEdit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdEdit.Click
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		Dim lngRow As Integer
 
 		Me.TopMost = False
@@ -300,13 +300,13 @@ L0:
 
 		GridRefreshTimer.Enabled = True
 		Exit Sub
-L0:
+ErrHandler:
 		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "QuickTextHotkeysPro.cmdEdit_Click")
 	End Sub
 
 	Private Sub cmdDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelete.Click
 		Dim bSelected As Boolean
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 
 		Dim iCount As Integer
 		Dim strEntry As String
@@ -395,7 +395,7 @@ L0:
 		FillGrid()
 
 		Exit Sub
-L0:
+ErrHandler:
 		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "QuickTextHotkeysPro.cmdDelete_Click")
 	End Sub
 
